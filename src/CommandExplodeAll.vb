@@ -1,0 +1,81 @@
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.DatabaseServices
+
+''' <summary>
+''' Class for the command ExplodeAll.
+''' </summary>
+Public Class CommandExplodeAll
+
+
+#Region "Bent Bar Symbols"
+
+    ''' <summary>
+    ''' Explodes all Bent Bar Symbols into space elements, 
+    ''' then erases the Bent Bar Symbols.
+    ''' </summary>
+    Private Shared Sub ExplodeBBS(ByVal db As Database,
+                             ByVal spaceName As String)
+
+        ' All explosions and erasures share one transaction and are committed together.
+        Using trx As Transaction = db.TransactionManager.StartTransaction
+
+            ' Read Block table
+            Dim bt As BlockTable = db.BlockTableId.GetObject(OpenMode.ForRead)
+
+            ' Read Space record
+            If Not bt.Has(spaceName) Then
+                ' A missing space leaves nothing to do; the empty transaction is committed and
+                ' the method returns.
+                trx.Commit()
+                Return
+            End If
+            Dim space As BlockTableRecord = bt(spaceName).GetObject(OpenMode.ForWrite)
+
+            ' Read AutoRebar_BBS block definition.
+            If bt.Has("AutoRebar_BBS") Then
+
+                Dim bbsBlock As BlockTableRecord = bt("AutoRebar_BBS").GetObject(OpenMode.ForRead)
+                ' Without the symbol block definition there are no references to explode.
+                Dim bbsIds As ObjectIdCollection = bbsBlock.GetBlockReferenceIds(False, False)
+
+                ' Loop in the bent bar symbols
+                For Each bbsId As ObjectId In bbsIds
+                    ' Get bbs
+                    If (bbsId.IsValid And _
+                      Not bbsId.IsErased And _
+                      Not bbsId.IsNull) Then
+                        Dim bbsRef As BlockReference = bbsId.GetObject(OpenMode.ForWrite)
+
+                        ' Explode bbs
+                        Dim coll As New DBObjectCollection()
+                        ' Explode leaves the reference unchanged and returns new entities that
+                        ' belong to no space yet.
+                        bbsRef.Explode(coll)
+
+                        ' Add explosion result to space.
+                        For Each ent As Entity In coll
+                            ' Each piece is put on the exploded-symbol layer, then appended
+                            ' and registered with the transaction so it is saved with the
+                            ' commit.
+                            ent.Layer = AutoRebarLayers.ExplodedBBS.Name
+                            space.AppendEntity(ent)
+                            trx.AddNewlyCreatedDBObject(ent, True)
+                        Next
+
+                        ' Erase Block reference.
+                        bbsRef.Erase()
+                    End If
+                Next
+            End If
+
+            ' Save changes
+            trx.Commit()
+        End Using
+
+    End Sub
+
+#End Region
+
+
+End Class
