@@ -84,7 +84,7 @@ Public Class CommandAREdit
     ''' </summary>
     Private Shared Sub SetXdataRebar(ByRef xdata As XdataRebar, ByVal form As FormEditRebar)
         With xdata
-            .Diameter_ud = Units.Convert(form.TextBoxDiameter.Text, _
+            .Diameter_ud = Units.Convert(CDbl(form.TextBoxDiameter.Text), _
                                               Options.Current.Units.RebarDiameterUnit, _
                                               Options.Current.Units.ModelUnit)
             Dim selectedModality As Object = form.ComboBoxModality.SelectedItem
@@ -113,7 +113,7 @@ Public Class CommandAREdit
             .n = form.TextBoxn.Text
             .a = form.TextBoxa.Text
             .b = form.TextBoxb.Text
-            .Spacing_ud = Units.Convert(form.TextBoxSpacing_cu.Text, _
+            .Spacing_ud = Units.Convert(CDbl(form.TextBoxSpacing_cu.Text), _
                                              Options.Current.Units.SpacingUnit, _
                                              Options.Current.Units.ModelUnit)
             ' In manual mode the typed extension is stored. In connected mode only the dimension

@@ -30,7 +30,7 @@ Public Class CommandBBS
             If Not myinspoint.Status = PromptStatus.OK Then Exit Sub
             ' The picked point is in UCS and is converted to WCS. The rotation follows the
             ' current UCS angle.
-            Dim myinsertionpoint As Point3d = myinspoint.Value.ToGlobal(doc)
+            Dim myinsertionpoint As Point3d = Utility.ToGlobal(myinspoint.Value, doc)
             Dim rotation As Double = UcsAngle(doc)
             InsertBlock(db, CurrentSpaceName(db), myinsertionpoint, rotation, blockname, 1, 1, 1)
         End If

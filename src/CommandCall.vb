@@ -58,7 +58,7 @@ Public Class CommandCall
         End Select
         ' The UCS point is kept for the rotation prompt. Its WCS copy goes to MarkCall.
         Dim insertionpoint As Point3d = inspointresult.Value
-        Dim globalinsertionpoint As Point3d = insertionpoint.ToGlobal(doc)
+        Dim globalinsertionpoint As Point3d = Utility.ToGlobal(insertionpoint, doc)
 
         ' Get rotation 
         Dim rotationresult As PromptPointResult = EditorAutoRebar.GetRotation(insertionpoint)
@@ -73,7 +73,7 @@ Public Class CommandCall
                 Exit Sub
         End Select
         ' The rotation is passed as a WCS point, not as an angle.
-        Dim myrotation As Point3d = rotationresult.Value.ToGlobal(doc)
+        Dim myrotation As Point3d = Utility.ToGlobal(rotationresult.Value, doc)
 
         ' Create an instance of MarkCall with the required info
         Dim mycall As New MarkCall(doc.Database, globalinsertionpoint, myrotation, mymarkid.Handle, Options.Current.Scale)

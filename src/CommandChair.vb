@@ -87,7 +87,7 @@ Public Class CommandChair
         inspointresult = EditorAutoRebar.GetVertice1
         Select Case inspointresult.Status
             Case PromptStatus.OK
-                insertionpointglobal = inspointresult.Value.ToGlobal(doc)
+                insertionpointglobal = Utility.ToGlobal(inspointresult.Value, doc)
             Case PromptStatus.None
                 Exit Sub
             Case PromptStatus.Cancel

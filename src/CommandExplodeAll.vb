@@ -7,6 +7,53 @@ Imports Autodesk.AutoCAD.DatabaseServices
 ''' </summary>
 Public Class CommandExplodeAll
 
+    ''' <summary>
+    ''' Explodes, without prompts, every AutoRebar entity of the current space through its explode
+    ''' overrule, as EXPLODE does, then the Bent Bar Symbols. The entities are erased only after
+    ''' all are exploded, because a call is drawn from its mark and a mark from its rebars.
+    ''' </summary>
+    Public Shared Sub Run()
+        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+
+        'Check for valid layers, create new ones if necessary
+        AutoRebarLayers.ControllaTutti(db)
+
+        Using trx As Transaction = db.TransactionManager.StartTransaction
+            Dim space As BlockTableRecord = db.CurrentSpaceId.GetObject(OpenMode.ForWrite)
+
+            ' Rebars, marks, calls and section bars of the current space
+            Dim ids As New List(Of ObjectId)
+            For Each id As ObjectId In space
+                Dim ent As Entity = id.GetObject(OpenMode.ForRead)
+                If (TypeOf ent Is Polyline AndAlso XdataRebar.ContainsRebarXData(ent)) OrElse
+                   (TypeOf ent Is Line AndAlso (XdataMark.ContainsMarkXData(ent) OrElse XdataCall.ContainsCallXData(ent) OrElse XdataSecBars.ContainsSecBarsXData(ent))) OrElse
+                   (TypeOf ent Is DBPoint AndAlso XdataSecBar.ContainsSecBarXData(ent)) Then
+                    ids.Add(id)
+                End If
+            Next
+
+            ' The explode overrules draw the pieces themselves; whatever comes back in the
+            ' collection is added to the space.
+            For Each id As ObjectId In ids
+                Dim overruled As Entity = id.GetObject(OpenMode.ForRead)
+                Dim coll As New DBObjectCollection()
+                overruled.Explode(coll)
+                For Each ent As Entity In coll
+                    space.AppendEntity(ent)
+                    trx.AddNewlyCreatedDBObject(ent, True)
+                Next
+            Next
+
+            For Each id As ObjectId In ids
+                id.GetObject(OpenMode.ForWrite).Erase()
+            Next
+
+            ' Save changes
+            trx.Commit()
+        End Using
+
+        ExplodeBBS(db, Utility.CurrentSpaceName(db))
+    End Sub
 
 #Region "Bent Bar Symbols"
 

@@ -302,9 +302,9 @@ Public Class FormOptions
 
         ' Enum values are used directly as indexes, so they must match the order of items in each
         ' list.
-        ComboBoxStirrupHookPosition.SelectedIndex = Stirrup.HookPosition.TopLeft
-        ComboBoxCrosstieHookAngle1.SelectedIndex = Rebar.CrosstieHookAngles.Degree135
-        ComboBoxCrosstieHookAngle2.SelectedIndex = Rebar.CrosstieHookAngles.Degree135
+        ComboBoxStirrupHookPosition.SelectedIndex = Stirrup.HookMark.TopLeft
+        ComboBoxCrosstieHookAngle1.SelectedIndex = Crosstie.HookAngle.deg135
+        ComboBoxCrosstieHookAngle2.SelectedIndex = Crosstie.HookAngle.deg135
 
         TextBoxMarkPaperTextHeight.Text = (3.0).ToString
         TextBoxStartingMark.Text = (1).ToString

@@ -26,7 +26,7 @@ Public Class RebarPropertiesOverrule
     strDiameterUd = Units.ShortName(Options.Current.Units.RebarDiameterUnit)
     ' The area is rounded with the diameter digits. Its label is the diameter unit's short name
     ' followed by "2".
-    dtemp = Math.Round(currentRebar.GetArea(Options.Current.Units.ModelUnit, Options.Current.Units.RebarDiameterUnit), CInt(Options.Current.Digits.RebarDiameterDigits))
+    dtemp = Math.Round(currentRebar.CrossSection(Options.Current.Units.ModelUnit, Options.Current.Units.RebarDiameterUnit), CInt(Options.Current.Digits.RebarDiameterDigits))
     valDiameterMu = dtemp.ToString
     strDiameterMu = Units.ShortName(Options.Current.Units.RebarDiameterUnit) & "2"
     dtemp = Math.Round(Units.Convert(currentRebar.Length_ud, Options.Current.Units.ModelUnit, Options.Current.Units.RebarTotalLengthUnit), CInt(Options.Current.Digits.RebarTotalLengthDigits))

@@ -66,6 +66,44 @@ Public Class XdataAutoRebar
             End Using
         End If
     End Sub
+
+    ''' <summary>
+    ''' Replaces the object's XData under appName with the name followed by the fields, in the
+    ''' order given, which must be the order Read expects. The object is opened for write in a
+    ''' transaction of its own, so a caller may hold it open for read. Doubles are stored as 1040,
+    ''' Integers as 1071, Booleans (as 1 or 0) and enumerations as 1070, a direction as a 1010
+    ''' point, a handle or each handle of a list as a 1000 hex string (a null handle gives "0")
+    ''' and a string as 1000.
+    ''' </summary>
+    Protected Shared Sub WriteXdata(db As Database, id As ObjectId, appName As String, ParamArray fields As Object())
+        Dim rb As New ResultBuffer(New TypedValue(1001, appName))
+        For Each field As Object In fields
+            If TypeOf field Is Double Then
+                rb.Add(New TypedValue(1040, field))
+            ElseIf TypeOf field Is Boolean Then
+                rb.Add(New TypedValue(1070, CShort(If(CBool(field), 1, 0))))
+            ElseIf TypeOf field Is [Enum] Then
+                rb.Add(New TypedValue(1070, CShort(field)))
+            ElseIf TypeOf field Is Integer Then
+                rb.Add(New TypedValue(1071, field))
+            ElseIf TypeOf field Is Vector3d Then
+                rb.Add(New TypedValue(1010, Point3d.Origin + DirectCast(field, Vector3d)))
+            ElseIf TypeOf field Is Handle Then
+                rb.Add(New TypedValue(1000, field.ToString))
+            ElseIf TypeOf field Is List(Of Handle) Then
+                For Each h As Handle In DirectCast(field, List(Of Handle))
+                    rb.Add(New TypedValue(1000, h.ToString))
+                Next
+            Else
+                rb.Add(New TypedValue(1000, field))
+            End If
+        Next
+        Using tr As Transaction = db.TransactionManager.StartTransaction
+            Dim obj As DBObject = tr.GetObject(id, OpenMode.ForWrite)
+            obj.XData = rb
+            tr.Commit
+        End Using
+    End Sub
 End Class
 
 Public Class XdataCall
@@ -120,6 +158,10 @@ Public Class XdataCall
         Return True
     End Function
 
+    Public Sub Write(db As Database, id As ObjectId)
+        WriteXdata(db, id, XdataAppNameCall, DisplayD, DisplayN, DisplayL, DisplayE, DisplayNotes, MarkHandle, Scale)
+    End Sub
+
 End Class
 
 Public Class XdataDimension
@@ -164,6 +206,10 @@ Public Class XdataDimension
 
         Return True
     End Function
+
+    Public Sub Write(db As Database, id As ObjectId)
+        WriteXdata(db, id, XdataAppNameDimension, LinkedHandles)
+    End Sub
 
 End Class
 
@@ -234,6 +280,14 @@ Public Class XdataMark
         Return True
     End Function
 
+    ''' <summary>
+    ''' Follows IndiceXdataMark, where IsConnectedToDimension comes before Extension.
+    ''' </summary>
+    Public Sub Write(db As Database, id As ObjectId)
+        WriteXdata(db, id, XdataAppNameMark, MarkNumber, RebarHandle1, IsVariable, RebarHandle2, Description, Scale, n, a, b,
+                   Spacing_ud, IsconnectedToDimension, Extension_ud, DimensionHandle, LinkedHandles)
+    End Sub
+
 End Class
 
 Public Class XdataRebar
@@ -298,6 +352,11 @@ Public Class XdataRebar
         Return True
     End Function
 
+    Public Sub Write(db As Database, id As ObjectId)
+        WriteXdata(db, id, XdataAppNameRebar, Diameter_ud, Modality, IncludeLocalDimensions, Scale, Direction,
+                   Hide45, Hide90, Hide135, SpecialEnd1Type, SpecialEnd2Type, LinkedHandles)
+    End Sub
+
 End Class
 
 Public Class XdataSecBars
@@ -345,6 +404,10 @@ Public Class XdataSecBars
         Return True
     End Function
 
+    Public Sub Write(db As Database, id As ObjectId)
+        WriteXdata(db, id, XdataAppNameSecBars, Diameter_ud, Mode, Spacing_ud, NumOfBars)
+    End Sub
+
 End Class
 
 Public Class XdataSecBar
@@ -381,4 +444,8 @@ Public Class XdataSecBar
         Diameter_ud = values(IndiceXdataSecBar.Diameter).Value
         Return True
     End Function
+
+    Public Sub Write(db As Database, id As ObjectId)
+        WriteXdata(db, id, XdataAppNameSecBar, Direction, Diameter_ud)
+    End Sub
 End Class
