@@ -338,8 +338,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             mItems.Clear()
         End Sub
 
-        Public Function GetEnumerator() As DBObjectCollectionEnumerator
-            Return New DBObjectCollectionEnumerator(mItems)
+        Public Function GetEnumerator() As ListEnumerator(Of DBObject)
+            Return New ListEnumerator(Of DBObject)(mItems)
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -351,38 +351,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             For Each obj In mItems
                 obj.Dispose()
             Next
-        End Sub
-    End Class
-
-    Public Class DBObjectCollectionEnumerator
-        Implements IEnumerator
-
-        Private ReadOnly mItems As List(Of DBObject)
-        Private mIndex As Integer = -1
-
-        Friend Sub New(items As List(Of DBObject))
-            mItems = items
-        End Sub
-
-        Public ReadOnly Property Current As DBObject
-            Get
-                Return mItems(mIndex)
-            End Get
-        End Property
-
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return Current
-            End Get
-        End Property
-
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            mIndex += 1
-            Return mIndex < mItems.Count
-        End Function
-
-        Public Sub Reset() Implements IEnumerator.Reset
-            mIndex = -1
         End Sub
     End Class
 
@@ -425,8 +393,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             mItems.Clear()
         End Sub
 
-        Public Function GetEnumerator() As ObjectIdCollectionEnumerator
-            Return New ObjectIdCollectionEnumerator(mItems)
+        Public Function GetEnumerator() As ListEnumerator(Of ObjectId)
+            Return New ListEnumerator(Of ObjectId)(mItems)
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -434,17 +402,18 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    Public Class ObjectIdCollectionEnumerator
+    ''' <summary>Enumerates a list by index, so items added during a For Each are visited too.</summary>
+    Public Class ListEnumerator(Of T)
         Implements IEnumerator
 
-        Private ReadOnly mItems As List(Of ObjectId)
+        Private ReadOnly mItems As List(Of T)
         Private mIndex As Integer = -1
 
-        Friend Sub New(items As List(Of ObjectId))
+        Friend Sub New(items As List(Of T))
             mItems = items
         End Sub
 
-        Public ReadOnly Property Current As ObjectId
+        Public ReadOnly Property Current As T
             Get
                 Return mItems(mIndex)
             End Get

@@ -40,45 +40,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return value.Id
         End Function
 
-        Public Function GetEnumerator() As SymbolTableEnumerator
-            Return New SymbolTableEnumerator(mRecords.FindAll(Function(r) Not r.IsErased).ConvertAll(Function(r) r.Id))
+        Public Function GetEnumerator() As ListEnumerator(Of ObjectId)
+            Return New ListEnumerator(Of ObjectId)(mRecords.FindAll(Function(r) Not r.IsErased).ConvertAll(Function(r) r.Id))
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
         End Function
-    End Class
-
-    Public Class SymbolTableEnumerator
-        Implements IEnumerator
-
-        Private ReadOnly mIds As List(Of ObjectId)
-        Private mIndex As Integer = -1
-
-        Friend Sub New(ids As List(Of ObjectId))
-            mIds = ids
-        End Sub
-
-        Public ReadOnly Property Current As ObjectId
-            Get
-                Return mIds(mIndex)
-            End Get
-        End Property
-
-        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
-            Get
-                Return Current
-            End Get
-        End Property
-
-        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            mIndex += 1
-            Return mIndex < mIds.Count
-        End Function
-
-        Public Sub Reset() Implements IEnumerator.Reset
-            mIndex = -1
-        End Sub
     End Class
 
     Public Class SymbolTableRecord
