@@ -246,10 +246,10 @@ ricomincio:
                                         ElseIf pPrResPts4.StringResult = "Undo" Then
 
                                             currentRebar.EraseMe()
-                                            ' Undo drops the last centerline node. If none remain,
+                                            ' Undo drops the last step of both centerlines. If none remain,
                                             ' bDraw is cleared so the outer loop asks for the
                                             ' first segment again.
-                                            currentRebar.CenterLine.RemoveLast()
+                                            currentRebar.RemoveLast()
 
                                             If currentRebar.CenterLine.Count = 0 Then
 
@@ -369,7 +369,7 @@ ricomincio:
                                         ElseIf pPrResAng.StringResult = "Undo" Then
 
                                             currentRebar.EraseMe()
-                                            currentRebar.CenterLine.RemoveLast()
+                                            currentRebar.RemoveLast()
                                             If currentRebar.CenterLine.Count = 0 Then
                                                 daFareDopoCalandratura = daFare.Vertice
 

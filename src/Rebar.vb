@@ -714,6 +714,7 @@ Public Class Rebar
          )
             Me.mCenterLine = New CenterLine(myInitialStraightSectionData)
             Me.mOverruledCenterLine = New CenterLine(myInitialStraightSectionData)
+            Me.SetLocalDimensionList()
         End If
     End Sub
     '
@@ -878,6 +879,26 @@ Public Class Rebar
             ' SpecialEnd1 and SpecialEnd2, which are the ones DrawMe added.
             EraseEntity(Me.Database, mSpecialEnd1.DBObjectCollection)
             EraseEntity(Me.Database, mSpecialEnd2.DBObjectCollection)
+        End If
+    End Sub
+    '
+    '
+    'Public Sub RemoveLast()
+    '
+    '
+    ''' <summary>
+    ''' Undoes the last step in both centerlines. While overruling, a node added after a straight
+    ''' also put a fillet in OverruledCenterLine only: that fillet goes too, and the trimmed
+    ''' straight before it runs again to the node.
+    ''' </summary>
+    Public Sub RemoveLast()
+        Me.CenterLine.RemoveLast()
+        Me.OverruledCenterLine.RemoveLast()
+        If Me.CenterLine.Count > 0 AndAlso TypeOf Me.CenterLine.TrattoFinal Is StraightSection AndAlso TypeOf Me.OverruledCenterLine.TrattoFinal Is CurvedSection Then
+            Me.OverruledCenterLine.RemoveLast()
+            Dim myTrimmedSection As Section = Me.OverruledCenterLine.TrattoFinal
+            Me.OverruledCenterLine.RemoveLast()
+            Me.OverruledCenterLine.Add(New StraightSection(myTrimmedSection.PointInitial, Me.CenterLine.VerticeFinal))
         End If
     End Sub
     '
