@@ -73,7 +73,8 @@ Public Class AutoRebarEvents
 		' The command may have erased an object after it was queued, so erased and null ids
 		' are skipped.
 		If Not id.IsNull AndAlso Not id.IsErased AndAlso id.IsValid Then
-			' GetObject needs an active transaction. The object is only opened for read here.
+			' GetObject needs an active transaction. The object is only opened for read here, but
+			' the regens of the linked objects are nested in it, so it is committed to keep them.
 			Using tr As Transaction = db.TransactionManager.StartTransaction
 				Dim obj As DBObject = id.GetObject(OpenMode.ForRead)
 				If TypeOf obj Is Polyline Then
@@ -91,6 +92,7 @@ Public Class AutoRebarEvents
 					Dim dimen As Dimension = obj
 					If XdataDimension.ContainsDimensionXData(dimen) Then UpdateObjectsLinkedToDimension(db, dimen)
 				End If
+				tr.Commit()
 
 			End Using
 		End If

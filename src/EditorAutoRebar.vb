@@ -455,9 +455,9 @@ Partial Public Class EditorAutoRebar
         Dim options As PromptPointOptions
         Dim message As String = ""
         If variableOption Then
-            message = "Specify insertion point"
-        Else
             message = "Specify insertion point or"
+        Else
+            message = "Specify insertion point"
         End If
         options = New PromptPointOptions(vbCrLf & message)
         If variableOption Then
