@@ -45,7 +45,7 @@ Namespace Autodesk.AutoCAD.EditorInput
         Friend Overridable Function PromptText() As String
             Dim text As String = Message.TrimStart(ControlChars.Cr, ControlChars.Lf)
             If Keywords.Names.Count > 0 Then text &= " [" & String.Join("/", Keywords.Names) & "]"
-            Return text.Trim() & ": "
+            Return text.Trim().TrimEnd(":"c) & ": "
         End Function
     End Class
 
@@ -340,10 +340,8 @@ Namespace Autodesk.AutoCAD.EditorInput
         ''' <summary>Reads one answer; Nothing for Esc.</summary>
         Private Shared Function Ask(prompt As String) As String
             Dim line As String = Host.ReadLine(prompt)
-            If line Is Nothing OrElse line.Trim() = "*Cancel*" Then
-                Host.Write("*Cancel*" & vbLf)
-                Return Nothing
-            End If
+            If line Is Nothing Then Host.Write("*Cancel*" & vbLf)
+            If line Is Nothing OrElse line.Trim() = "*Cancel*" Then Return Nothing
             Return line.Trim()
         End Function
 
