@@ -26,7 +26,7 @@ Public Class SecBarsPropertiesOverrule
         text &= "            Diameter = "
         ' Stored lengths are in model units and are converted to the user's chosen display units.
         text &= Units.Convert(reader.Diameter_ud, Options.Current.Units.ModelUnit, Options.Current.Units.RebarDiameterUnit)
-        text &= Options.Current.Units.RebarDiameterUnit.ToString
+        text &= " " & Options.Current.Units.RebarDiameterUnit.ToString
         text &= vbCrLf
         ' Any other mode lists only handle and diameter.
         Select Case reader.Mode

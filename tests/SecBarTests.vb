@@ -49,7 +49,7 @@ Public Class SecBarTests
         Dim output As String = Run("LIST", "0.5,0", "")
         Dim handle As String = Drawing.Entities(Of Line)()(0).Handle.ToString()
         Assert.Contains("SecBars" & Environment.NewLine & "            Handle: " & handle & Environment.NewLine &
-                        "            Diameter = 12Millimeters" & Environment.NewLine & "            Spacing = 150 Millimeters", output)
+                        "            Diameter = 12 Millimeters" & Environment.NewLine & "            Spacing = 150 Millimeters", output)
     End Sub
 
     <Fact>
