@@ -14,7 +14,7 @@ Namespace Autodesk.AutoCAD.Geometry
 
     ''' <summary>
     ''' The base of the 3D curves (Line3d, LineSegment3d, CircularArc3d). IntersectWith handles
-    ''' every pair of them.
+    ''' a line with a line or with an arc, the pairs the plug-in intersects.
     ''' </summary>
     Public MustInherit Class Curve3d
         Inherits Entity3d
@@ -33,8 +33,8 @@ Namespace Autodesk.AutoCAD.Geometry
 
         ''' <summary>
         ''' The points where the two curves meet, or Nothing when they do not meet. Parallel
-        ''' lines (also coincident ones) and concentric circles give Nothing. Line/circle
-        ''' points come in the order of the line's direction.
+        ''' lines (also coincident ones) give Nothing. Line/circle points come in the order of the
+        ''' line's direction.
         ''' </summary>
         Public Function IntersectWith(entity As Curve3d) As Point3d()
             If entity Is Nothing Then Throw New ArgumentNullException(NameOf(entity))
@@ -49,8 +49,6 @@ Namespace Autodesk.AutoCAD.Geometry
                 candidates = LineCircle(o1, d1, DirectCast(entity, CircularArc3d))
             ElseIf TypeOf Me Is CircularArc3d AndAlso isLine2 Then
                 candidates = LineCircle(o2, d2, DirectCast(Me, CircularArc3d))
-            ElseIf TypeOf Me Is CircularArc3d AndAlso TypeOf entity Is CircularArc3d Then
-                candidates = CircleCircle(DirectCast(Me, CircularArc3d), DirectCast(entity, CircularArc3d))
             Else
                 Throw New NotSupportedException("Curve3d.IntersectWith: " & Me.GetType().Name & " with " & entity.GetType().Name)
             End If
@@ -93,7 +91,7 @@ Namespace Autodesk.AutoCAD.Geometry
         End Function
 
         ' The points where an infinite line meets the full circle of the arc.
-        Friend Shared Function LineCircle(origin As Point3d, vector As Vector3d, arc As CircularArc3d) As List(Of Point3d)
+        Private Shared Function LineCircle(origin As Point3d, vector As Vector3d, arc As CircularArc3d) As List(Of Point3d)
             Dim result As New List(Of Point3d)
             If vector.Length = 0.0 Then Return result
             Dim u As Vector3d = vector.GetNormal()
@@ -118,50 +116,6 @@ Namespace Autodesk.AutoCAD.Geometry
                 ' The line crosses the plane at one point, which may be on the circle.
                 Dim p As Point3d = origin + (origin.GetVectorTo(c).DotProduct(n) / un) * u
                 If Math.Abs(p.DistanceTo(c) - r) <= GeometryTolerance.EqualPoint Then result.Add(p)
-            End If
-            Return result
-        End Function
-
-        ' The points where the full circles of two arcs meet.
-        Private Shared Function CircleCircle(arc1 As CircularArc3d, arc2 As CircularArc3d) As List(Of Point3d)
-            Dim result As New List(Of Point3d)
-            Dim n1 As Vector3d = arc1.Normal
-            Dim n2 As Vector3d = arc2.Normal
-            Dim c1 As Point3d = arc1.Center
-            Dim c2 As Point3d = arc2.Center
-            Dim r1 As Double = arc1.Radius
-            Dim r2 As Double = arc2.Radius
-            Dim u As Vector3d = n1.CrossProduct(n2)
-            If u.Length <= GeometryTolerance.EqualVector Then
-                ' Parallel planes: the circles meet only when they share the plane.
-                If Math.Abs(c1.GetVectorTo(c2).DotProduct(n1)) > GeometryTolerance.EqualPoint Then Return result
-                Dim d As Double = c1.DistanceTo(c2)
-                If d <= GeometryTolerance.EqualPoint Then Return result
-                If d > r1 + r2 + GeometryTolerance.EqualPoint Then Return result
-                If d < Math.Abs(r1 - r2) - GeometryTolerance.EqualPoint Then Return result
-                Dim e As Vector3d = c1.GetVectorTo(c2) / d
-                Dim a As Double = (d * d + r1 * r1 - r2 * r2) / (2 * d)
-                Dim foot As Point3d = c1 + a * e
-                Dim h2 As Double = r1 * r1 - a * a
-                If h2 <= 0.0 OrElse Math.Sqrt(h2) <= GeometryTolerance.EqualPoint Then
-                    result.Add(foot)
-                Else
-                    Dim side As Vector3d = n1.CrossProduct(e)
-                    Dim h As Double = Math.Sqrt(h2)
-                    result.Add(foot - h * side)
-                    result.Add(foot + h * side)
-                End If
-            Else
-                ' The planes meet along a line; its points on circle 1 that are also on circle 2.
-                ' Plane i is ni·x = hi; with unit normals, 1 - (n1·n2)² = |u|².
-                Dim h1 As Double = n1.DotProduct(Point3d.Origin.GetVectorTo(c1))
-                Dim h2 As Double = n2.DotProduct(Point3d.Origin.GetVectorTo(c2))
-                Dim n12 As Double = n1.DotProduct(n2)
-                Dim onBoth As Vector3d = ((h1 - h2 * n12) * n1 + (h2 - h1 * n12) * n2) / u.DotProduct(u)
-                Dim origin As Point3d = Point3d.Origin + onBoth
-                For Each p As Point3d In LineCircle(origin, u, arc1)
-                    If Math.Abs(p.DistanceTo(c2) - r2) <= GeometryTolerance.EqualPoint Then result.Add(p)
-                Next
             End If
             Return result
         End Function
