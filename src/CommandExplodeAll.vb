@@ -14,6 +14,8 @@ Public Class CommandExplodeAll
     ''' </summary>
     Public Shared Sub Run()
         Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        ' The explode overrules do the work, also in a session where AUTOREBAR was not typed.
+        AutoRebarOverrules.RegisterAllOverrules(db)
 
         'Check for valid layers, create new ones if necessary
         AutoRebarLayers.ControllaTutti(db)

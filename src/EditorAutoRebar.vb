@@ -47,6 +47,7 @@ Partial Public Class EditorAutoRebar
         ' With a centimeter diameter unit, a remembered 16 mm is offered as 1.6, and an answer of
         ' 2 is stored as 20 mm.
         rdo.DefaultValue = Units.Convert(defaultValue_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit)
+        rdo.UseDefaultValue = True
 
         Dim res As PromptDoubleResult = ed.GetDouble(rdo)
         ' The remembered value changes only on OK. A cancel or Enter with no input keeps the
@@ -325,6 +326,7 @@ Partial Public Class EditorAutoRebar
         cover.AllowZero = True
         cover.AllowNegative = False
         cover.DefaultValue = Units.Convert(Last.ConcreteCover_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit)
+        cover.UseDefaultValue = True
 
         Dim res As PromptDoubleResult = ed.GetDouble(cover)
         If res.Status = PromptStatus.OK Then
@@ -370,6 +372,7 @@ Partial Public Class EditorAutoRebar
             defaultValue_mm = Last.HookedDiameter2_mm
         End If
         rdo.DefaultValue = Units.Convert(defaultValue_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit)
+        rdo.UseDefaultValue = True
 
         Dim res As PromptDoubleResult = ed.GetDouble(rdo)
         If res.Status = PromptStatus.OK Then
@@ -432,6 +435,7 @@ Partial Public Class EditorAutoRebar
         ' The default and the stored value are both in millimeters. Only the prompt works in the
         ' model unit.
         rdo.DefaultValue = Units.Convert(defaultValue_mm, UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
+        rdo.UseDefaultValue = True
 
         Dim res As PromptDoubleResult = ed.GetDouble(rdo)
         ' The last value for the chosen dimension is replaced only when the status is OK.
@@ -599,6 +603,7 @@ Partial Public Class EditorAutoRebar
         ' The default is the current scale, but the answer is not stored here. Saving it is left
         ' to the caller.
         pdo.DefaultValue = Options.Current.Scale
+        pdo.UseDefaultValue = True
         Dim promptdoubleres As PromptDoubleResult = doc.Editor.GetDouble(pdo)
         Return promptdoubleres
     End Function
@@ -614,6 +619,7 @@ Partial Public Class EditorAutoRebar
         ' The default is rounded to SpacingDigits so the prompt shows the same precision as the
         ' drawing labels. With a centimeter spacing unit, a remembered 125 mm is offered as 12.5.
         pdo.DefaultValue = Math.Round(Units.Convert(default_mm, UnitsValue.Millimeters, Options.Current.Units.SpacingUnit), Options.Current.Digits.SpacingDigits)
+        pdo.UseDefaultValue = True
         ' This keyword pairs with the "Spacing" keyword in GetNumberOfBars, so the caller can
         ' switch between the two prompts. A keyword answer leaves Last.Spacing_mm unchanged.
         pdo.Keywords.Add("Number of bars")
@@ -640,6 +646,7 @@ Partial Public Class EditorAutoRebar
         pio.AllowNegative = False
         pio.AllowZero = False
         pio.DefaultValue = defaultValue
+        pio.UseDefaultValue = True
         ' This keyword lets the caller switch back to the spacing prompt. Last.NumberOfBars
         ' changes only on OK.
         pio.Keywords.Add("Spacing")

@@ -697,9 +697,9 @@ Public Class LocalDimension
         Dim puntoMedio As Point3d
 
         Dim r As Double = sectionArcLenth.Arco3d.Radius
-        ' Example: a 90° bend with r = 40 gives rebarLen2 = 2 × π/2 × 40 ≈ 125.66, printed as
-        ' 125.7 with Factor 1 and one digit.
-        rebarLen2 = 2 * rad * r
+        ' Example: a 90° bend with r = 40 gives rebarLen2 = π/2 × 40 ≈ 62.83, printed as
+        ' 62.8 with Factor 1 and one digit.
+        rebarLen2 = rad * r
         Dim nss As String
         Dim facRotazione As Double
 

@@ -222,8 +222,9 @@ Public Class SecBars
                 Else
                     ' The bar count comes from the floored number of whole spacings plus one.
                     ' For length 1000 and spacing 150 that is 6 + 1 = 7 bars, the last at 900,
-                    ' so EndPoint is not reached unless length divides evenly.
-                    m_NumOfBars = CInt(Int(length / Me.Spacing_ud) + 1)
+                    ' so EndPoint is not reached unless length divides evenly. The quotient is rounded
+                    ' first, so that 0.6 / 0.2 = 2.9999999999999996 counts 3 spacings.
+                    m_NumOfBars = CInt(Int(Math.Round(length / Me.Spacing_ud, 9)) + 1)
                 End If
         End Select
 

@@ -72,9 +72,10 @@ Public Class DialogTests
 
     <Fact>
     Public Sub AROptionsCancelWritesNothingAndAZeroTextHeightTurnsRedAndDisablesOk()
-        Dim red As Boolean, okEnabled As Boolean = True
+        Dim red As Boolean, okEnabled As Boolean = True, custom As String = ""
         WithDialogs(
             Sub(f)
+                custom = If(Ctl(f, "RadioButtonCustomScale").Checked, Ctl(f, "TextBoxCustomScale").Text, "")
                 Ctl(f, "RadioButton20").Checked = True
                 Ctl(f, "TextBoxDimensionsPaperTextHeight").Text = "0"
                 red = Ctl(f, "TextBoxDimensionsPaperTextHeight").ForeColor = System.Drawing.Color.Red
@@ -82,12 +83,14 @@ Public Class DialogTests
                 Ctl(f, "ButtonCancel").PerformClick()
             End Sub,
             Sub()
-                Dim scale As Double = Options.Current.Scale
+                ' A custom scale, as read from the file, is shown in its box.
+                Options.Current.Scale = 75
                 Dim before As Byte() = OptionsFile()
                 Drawing.Run("AROPTIONS")
+                Assert.Equal("75", custom)
                 Assert.True(red)
                 Assert.False(okEnabled)
-                Assert.Equal(scale, Options.Current.Scale)
+                Assert.Equal(75.0, Options.Current.Scale)
                 Assert.Equal(before, OptionsFile())
             End Sub)
     End Sub

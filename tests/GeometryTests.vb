@@ -13,11 +13,13 @@ Public Class GeometryTests
         Assert.Equal("0,0; 2,0 b=0.4142; 2.03,0.03 b=1; 1.97,0.03", RebarTests.Nodes(Assert.Single(Drawing.Entities(Of Polyline)())))
     End Sub
 
-    ''' <summary>The three-point arc runs clockwise (bulge -1), and a node after it is taken along its end tangent.</summary>
+    ''' <summary>The three-point arc runs clockwise (bulge -1), and a node after it is taken along its end tangent.
+    ''' The arc's label gives its length, π × 1000.</summary>
     <Fact>
     Public Sub ANodeAfterAClockwiseArcFollowsItsEndTangent()
-        Drawing.Run("REBAR", "12", "0,0", "Arc", "1,1", "2,0", "3,-0.5", "")
+        Dim output As String = Drawing.Run("AUTOREBAR", "REBAR", "12", "0,0", "Arc", "1,1", "2,0", "3,-0.5", "", "REGEN")
         Assert.Equal("0,0 b=-1; 2,0; 2,-0.5", RebarTests.Nodes(Assert.Single(Drawing.Entities(Of Polyline)())))
+        Assert.Contains("""R1000-180°-L3142""", output)
     End Sub
 
     ''' <summary>

@@ -25,11 +25,14 @@ Public Class RebarTests
 
     <Fact>
     Public Sub RebarDrawsTheBarNodeByNodeWithItsXData()
-        Drawing.Run("REBAR", "12", "0,0", "1,0", "1,1", "")
-        Dim bar As Polyline = Assert.Single(Drawing.Entities(Of Polyline)())
-        Assert.Equal("0,0; 1,0; 1,1", Nodes(bar))
-        Assert.Equal("AutoRebar - Rebars", bar.Layer)
-        Assert.Equal(0.012, CDbl(Drawing.XValues(bar, "AReb.Rebar")(0)), 9)
+        Dim output As String = Drawing.Run("REBAR", "12", "0,0", "1,0", "1,1", "", "REBAR", "", "5,0", "6,0", "")
+        Dim bars As List(Of Polyline) = Drawing.Entities(Of Polyline)()
+        Assert.Equal("0,0; 1,0; 1,1", Nodes(bars(0)))
+        Assert.Equal("AutoRebar - Rebars", bars(0).Layer)
+        Assert.Equal(0.012, CDbl(Drawing.XValues(bars(0), "AReb.Rebar")(0)), 9)
+        ' The remembered diameter is offered and Enter takes it.
+        Assert.Contains("Specify diameter (Millimeters) <12>: " & Environment.NewLine, output)
+        Assert.Equal(0.012, CDbl(Drawing.XValues(bars(1), "AReb.Rebar")(0)), 9)
     End Sub
 
     <Fact>

@@ -70,6 +70,15 @@ Public Class ScheduleTests
     End Sub
 
     <Fact>
+    Public Sub ExplodeAllExplodesThroughTheOverrulesWithoutAutoRebar()
+        Autodesk.AutoCAD.Runtime.Overrule.Overruling = False
+        Dim output As String = Drawing.Run("SECBAR", "16", "1,1", "EXPLODEALL")
+        Assert.DoesNotContain("Unhandled", output)
+        Assert.Empty(Drawing.Entities(Of DBPoint)())
+        Assert.Equal("AutoRebar - exploded SecBars", Assert.Single(Drawing.Entities(Of Circle)()).Layer)
+    End Sub
+
+    <Fact>
     Public Sub ExplodeAllLeavesPlainEntitiesOnTheExplodedLayers()
         Dim output As String = RunOnBars("BBS", "10,0", "EXPLODEALL", "REGEN")
         Dim entities As List(Of Entity) = Drawing.Entities(Of Entity)()

@@ -25,12 +25,13 @@ Public Class SecBarTests
 
     <Fact>
     Public Sub EachBarIsDrawnAsACircleWithItsCrossHair()
-        Dim output As String = Run("REGEN")
+        Dim output As String = Run("SECBARS", "12", "200", "0,-2", "0.6,-2", "REGEN")
         Assert.Contains("CIRCLE [AutoRebar - exploded SecBars] center (1,1) r=0.008" & Environment.NewLine &
                         "LINE [AutoRebar - exploded SecBars] (0.984,1) - (1.016,1)" & Environment.NewLine &
                         "LINE [AutoRebar - exploded SecBars] (1,0.976) - (1,1.024)", output)
         Dim centers As String() = Regex.Matches(output, "CIRCLE \[AutoRebar - exploded SecBars\] center (\S+) r=0.006").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToArray()
-        Assert.Equal({"(0,0)", "(0.15,0)", "(0.3,0)", "(0.45,0)", "(0.6,0)", "(0.75,0)", "(0.9,0)", "(0,-1)", "(0.5,-1)", "(1,-1)"}, centers)
+        Assert.Equal({"(0,0)", "(0.15,0)", "(0.3,0)", "(0.45,0)", "(0.6,0)", "(0.75,0)", "(0.9,0)", "(0,-1)", "(0.5,-1)", "(1,-1)",
+                      "(0,-2)", "(0.2,-2)", "(0.4,-2)", "(0.6,-2)"}, centers)
     End Sub
 
     <Fact>

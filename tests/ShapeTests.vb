@@ -47,7 +47,7 @@ Public Class ShapeTests
         Dim output As String = Drawing.Run("AUTOREBAR", "STIRRUP", "8", "-5", "25", "0,0", "0.08,0.3",
                                            "CROSSTIE", "8", "20", "20", "0,0", "0,0",
                                            "CHAIR", "12", "0.01", "0.2", "0.15", "0,0")
-        Assert.Contains("Value must be positive." & Environment.NewLine & "Specify concrete cover (Millimeters): 25", output)
+        Assert.Contains("Value must be positive." & Environment.NewLine & "Specify concrete cover (Millimeters) <", output)
         Assert.Contains("No stirrup has been drawn.", output)
         Assert.Contains("No crosstie has been drawn.", output)
         Assert.Empty(Drawing.Entities(Of Entity)())

@@ -185,7 +185,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                                         Continue For
                                     End Try
                                     For Each piece As Entity In pieces
-                                        ent.mOwner.AppendEntity(piece)
+                                        DirectCast(tr.GetObject(ent.mOwner.Id, OpenMode.ForWrite), BlockTableRecord).AppendEntity(piece)
                                         tr.AddNewlyCreatedDBObject(piece, True)
                                     Next
                                     ent.Erase()
