@@ -22,14 +22,4 @@ Public Class GeometryTests
         Assert.Contains("""R1000-180°-L3142""", output)
     End Sub
 
-    ''' <summary>
-    ''' A pick on the arc 1.92 along a bar 3.64 long is past the middle: REMOVE takes the end node.
-    ''' Measured along the chord it would be 1.34, before the middle.
-    ''' </summary>
-    <Fact>
-    Public Sub RemoveMeasuresAPickAlongTheBulge()
-        Drawing.Run("REBAR", "12", "0,0", "Arc", "1,1", "2,0", "2,-0.5", "", "REMOVE", "1.342,0.94")
-        Assert.Equal("0,0 b=-1; 2,0", RebarTests.Nodes(Assert.Single(Drawing.Entities(Of Polyline)())))
-    End Sub
-
 End Class

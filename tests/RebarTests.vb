@@ -30,6 +30,8 @@ Public Class RebarTests
         Assert.Equal("0,0; 1,0; 1,1", Nodes(bars(0)))
         Assert.Equal("AutoRebar - Rebars", bars(0).Layer)
         Assert.Equal(0.012, CDbl(Drawing.XValues(bars(0), "AReb.Rebar")(0)), 9)
+        Dim bar As Rebar = Rebar.GetRebar(bars(0).Database, bars(0))
+        Assert.Equal({False, True, True}, {bar.HideData.Hide45, bar.HideData.Hide90, bar.HideData.Hide135})
         ' The remembered diameter is offered and Enter takes it.
         Assert.Contains("Specify diameter (Millimeters) <12>: " & Environment.NewLine, output)
         Assert.Equal(0.012, CDbl(Drawing.XValues(bars(1), "AReb.Rebar")(0)), 9)

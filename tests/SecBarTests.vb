@@ -47,10 +47,11 @@ Public Class SecBarTests
 
     <Fact>
     Public Sub ListShowsTheRow()
-        Dim output As String = Run("LIST", "0.5,0", "")
+        Dim output As String = Run("LIST", "0.5,0", "0.5,-1", "")
         Dim handle As String = Drawing.Entities(Of Line)()(0).Handle.ToString()
         Assert.Contains("SecBars" & Environment.NewLine & "            Handle: " & handle & Environment.NewLine &
                         "            Diameter = 12 Millimeters" & Environment.NewLine & "            Spacing = 150 Millimeters", output)
+        Assert.Contains("Number of bars = 3", output)
     End Sub
 
     <Fact>

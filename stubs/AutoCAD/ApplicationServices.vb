@@ -64,12 +64,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
 
     Public Class CommandEventArgs
         Inherits EventArgs
-
-        Public ReadOnly Property GlobalCommandName As String
-
-        Friend Sub New(globalCommandName As String)
-            Me.GlobalCommandName = globalCommandName
-        End Sub
     End Class
 
     Public Delegate Sub CommandEventHandler(sender As Object, e As CommandEventArgs)
@@ -112,7 +106,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         End Sub
 
         Friend Sub RaiseCommandEnded(name As String)
-            RaiseEvent CommandEnded(Me, New CommandEventArgs(name))
+            RaiseEvent CommandEnded(Me, New CommandEventArgs)
         End Sub
     End Class
 

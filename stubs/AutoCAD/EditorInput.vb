@@ -8,8 +8,6 @@ Namespace Autodesk.AutoCAD.EditorInput
 
     Public Enum PromptStatus
         None = 5000
-        Modeless = 5027
-        Other = 5028
         OK = 5100
         [Error] = -5001
         Cancel = -5002
@@ -264,8 +262,8 @@ Namespace Autodesk.AutoCAD.EditorInput
     End Class
 
     ''' <summary>
-    ''' Conditions that must all hold: (0, DXF names separated by commas), (1001, application),
-    ''' (8, layer), and groups between (-4, "&lt;OR") and (-4, "OR&gt;") or "&lt;AND"/"AND&gt;".
+    ''' Conditions that must all hold: (0, DXF name), (1001, application), and groups between
+    ''' (-4, "&lt;OR") and (-4, "OR&gt;") or "&lt;AND"/"AND&gt;".
     ''' </summary>
     Public Class SelectionFilter
         Private ReadOnly mValues As TypedValue()
@@ -300,9 +298,8 @@ Namespace Autodesk.AutoCAD.EditorInput
         Private Shared Function Test(obj As DBObject, tv As TypedValue) As Boolean
             Dim text As String = CStr(tv.Value)
             Select Case tv.TypeCode
-                Case 0 : Return Array.Exists(text.Split(","c), Function(n) String.Equals(n.Trim(), obj.DxfName, StringComparison.OrdinalIgnoreCase))
+                Case 0 : Return String.Equals(text, obj.DxfName, StringComparison.OrdinalIgnoreCase)
                 Case 1001 : Return obj.GetXDataForApplication(text) IsNot Nothing
-                Case 8 : Return TypeOf obj Is Entity AndAlso String.Equals(DirectCast(obj, Entity).Layer, text, StringComparison.OrdinalIgnoreCase)
                 Case Else : Throw New Runtime.Exception("eInvalidInput")
             End Select
         End Function

@@ -42,10 +42,7 @@ Namespace Autodesk.AutoCAD.GraphicsInterface
     End Class
 
     Public Structure FontDescriptor
-        Public ReadOnly TypeFace As String
-
         Public Sub New(typeface As String, bold As Boolean, italic As Boolean, characterSet As Integer, pitchAndFamily As Integer)
-            Me.TypeFace = typeface
         End Sub
     End Structure
 

@@ -11,9 +11,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Private mStart, mEnd As Point3d
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(startPoint As Point3d, endPoint As Point3d)
             mStart = startPoint
             mEnd = endPoint
@@ -325,15 +322,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Curve
 
         Private mCenter As Point3d
-        Private mNormal As Vector3d = Vector3d.ZAxis
         Private mRadius As Double
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(center As Point3d, normal As Vector3d, radius As Double)
             mCenter = center
-            mNormal = normal
             mRadius = radius
         End Sub
 
@@ -379,9 +371,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Private mPosition As Point3d
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(position As Point3d)
             mPosition = position
         End Sub
@@ -417,16 +406,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Enum TextHorizontalMode
         TextLeft = 0
-        TextCenter = 1
         TextRight = 2
-        TextAlign = 3
         TextMid = 4
-        TextFit = 5
     End Enum
 
     Public Enum TextVerticalMode
         TextBase = 0
-        TextBottom = 1
         TextVerticalMid = 2
         TextTop = 3
     End Enum

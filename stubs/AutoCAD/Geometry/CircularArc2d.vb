@@ -4,32 +4,22 @@ Imports Autodesk.AutoCAD.Runtime
 Namespace Autodesk.AutoCAD.Geometry
 
     ''' <summary>
-    ''' A 2D circular arc. The plug-in reads only Center and Radius; the other values are kept
-    ''' as given (angles from the reference vector, clockwise when isClockWise).
+    ''' A 2D circular arc. The plug-in reads only Center and Radius.
     ''' </summary>
     Public Class CircularArc2d
         Inherits DisposableWrapper
 
         Private ReadOnly mCenter As Point2d
         Private ReadOnly mRadius As Double
-        Private ReadOnly mStartAngle As Double
-        Private ReadOnly mEndAngle As Double
-        Private ReadOnly mReferenceVector As Vector2d
-        Private ReadOnly mIsClockWise As Boolean
 
         Public Sub New(center As Point2d, radius As Double, startAngle As Double, endAngle As Double, referenceVector As Vector2d, isClockWise As Boolean)
             mCenter = center
             mRadius = radius
-            mStartAngle = startAngle
-            mEndAngle = endAngle
-            mReferenceVector = referenceVector.GetNormal()
-            mIsClockWise = isClockWise
         End Sub
 
         ''' <summary>
-        ''' The arc from point1 through point2 to point3: the circle through the three points,
-        ''' reference vector Center→point1, start angle 0, end angle the sweep, clockwise when the
-        ''' points follow each other clockwise. Collinear points throw ArgumentException.
+        ''' The arc from point1 through point2 to point3, on the circle through the three points.
+        ''' Collinear points throw ArgumentException.
         ''' </summary>
         Public Sub New(point1 As Point2d, point2 As Point2d, point3 As Point2d)
             Dim b As Vector2d = point1.GetVectorTo(point2)
@@ -45,16 +35,6 @@ Namespace Autodesk.AutoCAD.Geometry
             Dim uy As Double = (b.X * cc - c.X * bb) / d
             mCenter = point1 + New Vector2d(ux, uy)
             mRadius = Math.Sqrt(ux * ux + uy * uy)
-            mIsClockWise = d < 0.0
-            Dim startVector As Vector2d = mCenter.GetVectorTo(point1)
-            Dim endVector As Vector2d = mCenter.GetVectorTo(point3)
-            mReferenceVector = startVector.GetNormal()
-            mStartAngle = 0.0
-            ' The sweep measured in the arc's own turning sense, in [0, 2π).
-            Dim sweep As Double = Math.Atan2(startVector.X * endVector.Y - startVector.Y * endVector.X, startVector.DotProduct(endVector))
-            If mIsClockWise Then sweep = -sweep
-            If sweep < 0.0 Then sweep += 2 * Math.PI
-            mEndAngle = sweep
         End Sub
 
         Public ReadOnly Property Center As Point2d

@@ -1,6 +1,4 @@
 ' Stand-in for AutoCAD: geometry types (AcGe) - the 2D point.
-Imports System.Globalization
-
 Namespace Autodesk.AutoCAD.Geometry
 
     ''' <summary>A 2D point. Nothing (a default structure) is the origin.</summary>
@@ -54,11 +52,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Shared Operator -(p As Point2d, v As Vector2d) As Point2d
             Return New Point2d(p.X - v.X, p.Y - v.Y)
         End Operator
-
-        ''' <summary>"(x,y)" in the invariant culture.</summary>
-        Public Overrides Function ToString() As String
-            Return String.Format(CultureInfo.InvariantCulture, "({0},{1})", mX, mY)
-        End Function
 
     End Structure
 

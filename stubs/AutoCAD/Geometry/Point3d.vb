@@ -1,6 +1,4 @@
 ' Stand-in for AutoCAD: geometry types (AcGe) - the 3D point.
-Imports System.Globalization
-
 Namespace Autodesk.AutoCAD.Geometry
 
     ''' <summary>A 3D point. Nothing (a default structure) is the origin.</summary>
@@ -114,11 +112,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Overrides Function GetHashCode() As Integer
             ' Adding 0.0 turns -0.0 into 0.0, which Equals treats as the same value.
             Return Tuple.Create(mX + 0.0, mY + 0.0, mZ + 0.0).GetHashCode()
-        End Function
-
-        ''' <summary>"(x,y,z)" in the invariant culture.</summary>
-        Public Overrides Function ToString() As String
-            Return String.Format(CultureInfo.InvariantCulture, "({0},{1},{2})", mX, mY, mZ)
         End Function
 
     End Structure

@@ -5,30 +5,14 @@ Namespace Autodesk.AutoCAD.Geometry
     Public Structure Scale3d
 
         Private ReadOnly mX As Double
-        Private ReadOnly mY As Double
-        Private ReadOnly mZ As Double
 
         Public Sub New(factorX As Double, factorY As Double, factorZ As Double)
             mX = factorX
-            mY = factorY
-            mZ = factorZ
         End Sub
 
         Public ReadOnly Property X As Double
             Get
                 Return mX
-            End Get
-        End Property
-
-        Public ReadOnly Property Y As Double
-            Get
-                Return mY
-            End Get
-        End Property
-
-        Public ReadOnly Property Z As Double
-            Get
-                Return mZ
             End Get
         End Property
 

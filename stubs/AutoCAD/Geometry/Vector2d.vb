@@ -1,6 +1,4 @@
 ' Stand-in for AutoCAD: geometry types (AcGe) - the 2D vector.
-Imports System.Globalization
-
 Namespace Autodesk.AutoCAD.Geometry
 
     ''' <summary>A 2D vector. Nothing (a default structure) is the zero vector.</summary>
@@ -57,11 +55,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Shared Operator *(factor As Double, vector As Vector2d) As Vector2d
             Return New Vector2d(factor * vector.X, factor * vector.Y)
         End Operator
-
-        ''' <summary>"(x,y)" in the invariant culture.</summary>
-        Public Overrides Function ToString() As String
-            Return String.Format(CultureInfo.InvariantCulture, "({0},{1})", mX, mY)
-        End Function
 
     End Structure
 
