@@ -105,7 +105,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             Host.Queue(command)
         End Sub
 
-        Friend Sub RaiseCommandEnded(name As String)
+        Friend Sub RaiseCommandEnded()
             RaiseEvent CommandEnded(Me, New CommandEventArgs)
         End Sub
     End Class

@@ -112,7 +112,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             Finally
                 mRunning = Nothing
             End Try
-            doc.RaiseCommandEnded(name.ToUpperInvariant())
+            doc.RaiseCommandEnded()
         End Sub
 
         ''' <summary>AutoCAD's own commands that the plug-in's jobs need.</summary>
@@ -184,8 +184,9 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                                         Write("1 could not be exploded." & vbLf)
                                         Continue For
                                     End Try
+                                    Dim space As BlockTableRecord = DirectCast(tr.GetObject(ent.mOwner.Id, OpenMode.ForWrite), BlockTableRecord)
                                     For Each piece As Entity In pieces
-                                        DirectCast(tr.GetObject(ent.mOwner.Id, OpenMode.ForWrite), BlockTableRecord).AppendEntity(piece)
+                                        space.AppendEntity(piece)
                                         tr.AddNewlyCreatedDBObject(piece, True)
                                     Next
                                     ent.Erase()

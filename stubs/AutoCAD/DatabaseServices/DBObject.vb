@@ -302,22 +302,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    Public Class DBObjectCollection
+    ''' <summary>The list behind DBObjectCollection and ObjectIdCollection, enumerated by index, so items added during a For Each are visited too.</summary>
+    Public MustInherit Class IndexedCollection(Of T)
         Inherits RXObject
         Implements IEnumerable
 
-        Private ReadOnly mItems As New List(Of DBObject)
+        Protected ReadOnly mItems As New List(Of T)
 
-        Public Function Add(value As DBObject) As Integer
+        Public Function Add(value As T) As Integer
             mItems.Add(value)
             Return mItems.Count - 1
         End Function
-
-        Default Public ReadOnly Property Item(index As Integer) As DBObject
-            Get
-                Return mItems(index)
-            End Get
-        End Property
 
         Public ReadOnly Property Count As Integer
             Get
@@ -329,13 +324,23 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             mItems.Clear()
         End Sub
 
-        Public Function GetEnumerator() As ListEnumerator(Of DBObject)
-            Return New ListEnumerator(Of DBObject)(mItems)
+        Public Function GetEnumerator() As ListEnumerator(Of T)
+            Return New ListEnumerator(Of T)(mItems)
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
             Return GetEnumerator()
         End Function
+    End Class
+
+    Public Class DBObjectCollection
+        Inherits IndexedCollection(Of DBObject)
+
+        Default Public ReadOnly Property Item(index As Integer) As DBObject
+            Get
+                Return mItems(index)
+            End Get
+        End Property
 
         ''' <summary>Disposes the items too.</summary>
         Protected Overrides Sub OnDispose()
@@ -347,36 +352,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     ''' <summary>Enumerated by index, so ids added during a For Each are visited too.</summary>
     Public Class ObjectIdCollection
-        Inherits RXObject
-        Implements IEnumerable
-
-        Private ReadOnly mItems As New List(Of ObjectId)
-
-        Public Function Add(value As ObjectId) As Integer
-            mItems.Add(value)
-            Return mItems.Count - 1
-        End Function
+        Inherits IndexedCollection(Of ObjectId)
 
         Public Function Contains(value As ObjectId) As Boolean
             Return mItems.Contains(value)
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mItems.Count
-            End Get
-        End Property
-
-        Public Sub Clear()
-            mItems.Clear()
-        End Sub
-
-        Public Function GetEnumerator() As ListEnumerator(Of ObjectId)
-            Return New ListEnumerator(Of ObjectId)(mItems)
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return GetEnumerator()
         End Function
     End Class
 
