@@ -90,7 +90,7 @@ Public MustInherit Class Cell : Implements IDisposable
                 For Each dbObject As DBObject In DBObjects
                     dbObject.Dispose()
                 Next
-                BoxRectangle.Dispose()
+                If IsValid Then BoxRectangle.Dispose()
             End If
         End If
         Me.disposedValue = True

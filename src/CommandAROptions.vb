@@ -25,6 +25,7 @@ Public Class CommandAROptions
             ' Only the active tab is remembered on cancel, so the dialog can reopen on the
             ' page the user left.
             FormOptions.lastSelectedTabPageName = aroptionsform.TabControl1.SelectedTab.Name
+            aroptionsform.Dispose()
             Exit Sub
         End If
 
@@ -269,6 +270,7 @@ Public Class CommandAROptions
 
         ' On OK the active tab is remembered as well, the same as on cancel.
         FormOptions.lastSelectedTabPageName = aroptionsform.TabControl1.SelectedTab.Name
+        aroptionsform.Dispose()
         ' Regenerates every open document, not just the active one, so bars already drawn
         ' anywhere show the new options.
         For Each doc As Document In Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager

@@ -60,7 +60,7 @@ Public Class CommandExplodeAll
 #Region "Bent Bar Symbols"
 
     ''' <summary>
-    ''' Explodes all Bent Bar Symbols into space elements, 
+    ''' Explodes the Bent Bar Symbols of the space into space elements, 
     ''' then erases the Bent Bar Symbols.
     ''' </summary>
     Private Shared Sub ExplodeBBS(ByVal db As Database,
@@ -95,6 +95,8 @@ Public Class CommandExplodeAll
                       Not bbsId.IsErased And _
                       Not bbsId.IsNull) Then
                         Dim bbsRef As BlockReference = bbsId.GetObject(OpenMode.ForWrite)
+                        ' A symbol on another layout or inside another block stays where it is.
+                        If bbsRef.OwnerId <> space.ObjectId Then Continue For
 
                         ' Explode bbs
                         Dim coll As New DBObjectCollection()

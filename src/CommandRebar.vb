@@ -115,6 +115,7 @@ ricomincio:
                                 Exit Sub
 
                             Case PromptStatus.None
+                                If Not IsNothing(currentRebar) Then currentRebar.Dispose()
                                 Exit Sub
 
                             Case Else

@@ -108,7 +108,7 @@ Public Class FormEditMark
                 1, _
                 False)
                 ' mark diameter
-                s &= Units.Convert(mark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit).ToString
+                s &= Math.Round(Units.Convert(mark.Diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit), CInt(Options.Current.Digits.RebarDiameterDigits)).ToString
                 s &= " / S"
                 ' mark total length
                 s &= "  L = "

@@ -213,6 +213,7 @@ Public Class FormOptions
         Else
             mThisFontStyle = FontStyle.Regular
         End If
+        If mFontBold Then mThisFontStyle = mThisFontStyle Or FontStyle.Bold
 
         Dim mFont As Font
         ' The Byte size widens to Single for the Font constructor.
@@ -226,6 +227,8 @@ Public Class FormOptions
             ' Without this call, a change to the font alone would never enable OK.
             CheckButtonOk()
         End If
+        mFont.Dispose()
+        aFontDialog.Dispose()
 
     End Sub
 
@@ -321,7 +324,7 @@ Public Class FormOptions
         CheckBoxDisplayNotesForCalls.Checked = False
 
 
-        ButtonOk.Enabled = True
+        CheckButtonOk()
     End Sub
 
 

@@ -84,9 +84,9 @@ Public Class LocalDimension
     Public ReadOnly Property TypeOfSection() As String
         Get
             If Section Is Nothing Then
-                Return Nothing.ToString
+                Return Nothing
             Else
-                Return GetType(Section).ToString
+                Return Section.GetType().ToString
             End If
         End Get
     End Property
@@ -795,7 +795,7 @@ Public Class LocalDimension
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
-                Text.Dispose()
+                If Text IsNot Nothing Then Text.Dispose()
             End If
 
         End If
@@ -861,9 +861,11 @@ Public Class LocalDimensionList
         Set(ByVal Value As Double)
             Dim mad As LocalDimension
 
+            mFactor = Value
             For Each mad In List
                 mad.Factor = Value
             Next
+            Update()
 
         End Set
     End Property
@@ -875,9 +877,11 @@ Public Class LocalDimensionList
         Set(ByVal Value As Byte)
             Dim mad As LocalDimension
 
+            mDigits = Value
             For Each mad In List
                 mad.Digits = Value
             Next
+            Update()
         End Set
     End Property
 
@@ -904,10 +908,12 @@ Public Class LocalDimensionList
                 Exit Property
             End If
 
+            mTextStyleId = Value
             Dim t As LocalDimension
             For Each t In List
                 t.TextStyleId = Value
             Next
+            Update()
         End Set
     End Property
 
@@ -917,9 +923,11 @@ Public Class LocalDimensionList
         End Get
         Set(ByVal Value As Double)
             Dim mad As LocalDimension
+            mUnitarOffset = Value
             For Each mad In List
                 mad.UnitarOffset = Value
             Next
+            Update()
         End Set
     End Property
 

@@ -511,7 +511,7 @@ Public Class Options
         End Set
       End Property
       Public Shared Function TextHeight_ud() As Double
-        TextHeight_ud = zalranex.AutoRebar.Units.Convert(Options.Current.Scale * Current.LocalDimension.TextHeight_pa, Options.Current.Units.LayoutUnit, Options.Current.Units.ModelUnit)
+        TextHeight_ud = zalranex.AutoRebar.Units.Convert(Options.Current.Scale * TextHeight_pa, Options.Current.Units.LayoutUnit, Options.Current.Units.ModelUnit)
       End Function
       ''' <summary>
       ''' Uses the mark's own paper height and the caller's scale.

@@ -756,7 +756,7 @@ Public Class Rebar
         mDatabase = myDatabase
         Me.mCenterLine = myCenterLine
         Me.Direction = xDirection
-        Me.mOverruledCenterLine = myCenterLine
+        Me.mOverruledCenterLine = myOverruledCenterline
         Me.mDiameter_ud = diameter_ud
         Me.mIsOverruling = isOverruling
         Me.mCurrentModality = modality
@@ -953,7 +953,7 @@ Public Class Rebar
         myLastSection = Me.OverruledCenterLine(Me.OverruledCenterLine.Count - 1)
         Dim myLastPoint_p As Point3d = myPenultimateSection.PointFinal
         Dim myNextSectionLength As Double
-        Dim result As Boolean
+        Dim result As Boolean = True
         Dim myLastSectionTangent As Vector3d = myPenultimateSection.TangenteFinal.GetNormal()
         Dim myNextSectionDistance As Double
         If TypeOf myPenultimateSection Is CurvedSection Then

@@ -14,10 +14,11 @@ Class Styles
                 tst = t.GetObject(database.TextStyleTableId, OpenMode.ForRead)
 
                 If tst.Has(Name) Then
-                    ' Committed before returning, because an uncommitted transaction is aborted
-                    ' when disposed.
+                    ' The id is read while the table is open. Committed before returning, because
+                    ' an uncommitted transaction is aborted when disposed.
+                    Dim styleId As ObjectId = tst(Name)
                     t.Commit()
-                    Return tst(Name)
+                    Return styleId
                 End If
 
                 tst.UpgradeOpen()

@@ -720,6 +720,7 @@ Public Class Utility
 			bt_layer.Add(layerRecord)
 			trans.AddNewlyCreatedDBObject(layerRecord, True)
 			trans.Commit()
+			Return layerRecord.ObjectId
 		End Using
 	End Function
 #Region "Clone"

@@ -49,9 +49,19 @@ Public Class DialogTests
             Sub(f)
                 Ctl(f, "ComboBoxSpacingDigits").SelectedIndex = 1
                 Ctl(f, "RadioButton20").Checked = True
+                ' The font dialog is closed with OK as it opens.
+                Dim timer As New Timer With {.Interval = 100}
+                AddHandler timer.Tick, Sub()
+                                           timer.Stop()
+                                           System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Last().AcceptButton.PerformClick()
+                                       End Sub
+                timer.Start()
+                Ctl(f, "ButtonFont").PerformClick()
                 Ctl(f, "ButtonOk").PerformClick()
             End Sub,
             Sub()
+                Options.Current.Font.TypeFace = "DejaVu Sans"
+                Options.Current.Font.Bold = True
                 Dim output As String = Drawing.Run("AUTOREBAR", "AROPTIONS", "REBAR", "12", "0,0", "3,0", "", "REGEN")
                 Assert.Contains("TEXT [AutoRebar - annotations] ""3000"" at (1.44,-0.058) h=0.04", output)
                 ' A new start reads the file: what the dialog wrote comes back.
@@ -60,6 +70,8 @@ Public Class DialogTests
                 Files.ReadOptionsFromFile()
                 Assert.Equal(20.0, Options.Current.Scale)
                 Assert.Equal(CByte(1), Options.Current.Digits.SpacingDigits)
+                ' A bold font stays bold through the font dialog.
+                Assert.True(Options.Current.Font.Bold)
                 ' A truncated file is replaced by the defaults.
                 Dim path As String = Files.OptionsFullPathFileName()
                 File.WriteAllBytes(path, File.ReadAllBytes(path).Take(50).ToArray())

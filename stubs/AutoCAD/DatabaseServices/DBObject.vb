@@ -188,6 +188,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private mColorIndex As Integer = 256
         Friend mOwner As BlockTableRecord
 
+        ''' <summary>The block table record that holds the entity; Null before it is appended.</summary>
+        Public ReadOnly Property OwnerId As ObjectId
+            Get
+                Return If(mOwner Is Nothing, ObjectId.Null, mOwner.Id)
+            End Get
+        End Property
+
         ''' <summary>Checked against the layer table of the entity's database, or of the working one before it has its own.</summary>
         Public Property Layer As String
             Get
