@@ -3,7 +3,6 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
 
-Imports zalranex.BarFactory
 Imports System.Collections.Generic
 Imports AcadApp = Autodesk.AutoCAD.ApplicationServices.Application
 

@@ -1,5 +1,3 @@
-Imports zalranex.BarFactory
-
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
