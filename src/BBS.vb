@@ -223,33 +223,33 @@ Public Class BBS
 		Dim BHNotesColumn As BH = GetMaxBHforColumn(Column.notes, strLineDatas)
 		Dim gap As Double = Options.Current.BendingSchedule.Gap_ud(Options.Current.ScaleForBendingSchedule)
 
-		Dim markH As Double = Math.Max(BHMark.Height_ud, BHDiameter.Height_ud)
-		markH = Math.Max(markH, BHShape.Height_ud)
-		markH = Math.Max(markH, BHLength.Height_ud)
-		markH = Math.Max(markH, BHQuantity.Height_ud)
-		markH = Math.Max(markH, BHMass.Height_ud)
-		markH = Math.Max(markH, BHPercentage.Height_ud)
-		markH = Math.Max(markH, BHNotes.Height_ud)
+		Dim headerH As Double = Math.Max(BHMark.Height_ud, BHDiameter.Height_ud)
+		headerH = Math.Max(headerH, BHShape.Height_ud)
+		headerH = Math.Max(headerH, BHLength.Height_ud)
+		headerH = Math.Max(headerH, BHQuantity.Height_ud)
+		headerH = Math.Max(headerH, BHMass.Height_ud)
+		headerH = Math.Max(headerH, BHPercentage.Height_ud)
+		headerH = Math.Max(headerH, BHNotes.Height_ud)
 
 		' A bound of 7 gives eight slots, indices 0 to 7, one per title column.
-		Dim linesInMarkCol(7) As Integer
-		linesInMarkCol(0) = Titles.Mark.Count
-		linesInMarkCol(1) = Titles.Diameter.Count
-		linesInMarkCol(2) = Titles.Shape.Count
-		linesInMarkCol(3) = Titles.Length.Count
-		linesInMarkCol(4) = Titles.Quantity.Count
-		linesInMarkCol(5) = Titles.Mass.Count
-		linesInMarkCol(6) = Titles.Percentage.Count
-		linesInMarkCol(7) = Titles.Notes.Count
+		Dim titleLineCounts(7) As Integer
+		titleLineCounts(0) = Titles.Mark.Count
+		titleLineCounts(1) = Titles.Diameter.Count
+		titleLineCounts(2) = Titles.Shape.Count
+		titleLineCounts(3) = Titles.Length.Count
+		titleLineCounts(4) = Titles.Quantity.Count
+		titleLineCounts(5) = Titles.Mass.Count
+		titleLineCounts(6) = Titles.Percentage.Count
+		titleLineCounts(7) = Titles.Notes.Count
 		Dim maximumLines As Integer
-		For i = 1 To linesInMarkCol.Count
-			maximumLines = Math.Max(maximumLines, linesInMarkCol(i - 1))
+		For i = 1 To titleLineCounts.Count
+			maximumLines = Math.Max(maximumLines, titleLineCounts(i - 1))
 		Next
 		Dim myTextHeigth As Double = Options.Current.BendingSchedule.TableTextHeigh_ud(Options.Current.ScaleForBendingSchedule)
 		' Header height comes from the tallest title's line count. For example, 2 lines with
 		' text 2.5 and gap 0.5 give 2*2.5 + 0.5 = 5.5, then 6.5 with padding.
-		markH = maximumLines * myTextHeigth + (maximumLines - 1) * gap
-		markH = markH + 2 * gap
+		headerH = maximumLines * myTextHeigth + (maximumLines - 1) * gap
+		headerH = headerH + 2 * gap
 		Dim dataH As Double = Math.Max(BHmarkColumn.Height_ud, BHDiameterColumn.Height_ud)
 		dataH = Math.Max(dataH, Options.Current.BendingSchedule.MiniatureCellHeigth_ud(Options.Current.ScaleForBendingSchedule))
 		dataH = Math.Max(dataH, BHLengthColumn.Height_ud)
@@ -280,35 +280,35 @@ Public Class BBS
 		Dim myCell As TextCell
 		Dim myBC As BoundingBox
 
-		myBC = New BoundingBox(br_pt, angle_rad, markW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, markW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Mark)
 		mCells.Add(myCell)
 		br_pt = br_pt + markW * versus
-		myBC = New BoundingBox(br_pt, angle_rad, diameterW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, diameterW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Diameter)
 		mCells.Add(myCell)
 		br_pt = br_pt + diameterW * versus
-		myBC = New BoundingBox(br_pt, angle_rad, shapeW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, shapeW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Shape)
 		mCells.Add(myCell)
 		br_pt = br_pt + shapeW * versus
-		myBC = New BoundingBox(br_pt, angle_rad, lengthW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, lengthW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Length)
 		mCells.Add(myCell)
 		br_pt = br_pt + lengthW * versus
-		myBC = New BoundingBox(br_pt, angle_rad, qtyW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, qtyW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Quantity)
 		mCells.Add(myCell)
 		br_pt = br_pt + qtyW * versus
-		myBC = New BoundingBox(br_pt, angle_rad, massW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, massW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Mass)
 		mCells.Add(myCell)
 		br_pt = br_pt + massW * versus
-		myBC = New BoundingBox(br_pt, angle_rad, percW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, percW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Percentage)
 		mCells.Add(myCell)
 		br_pt = br_pt + percW * versus
-		myBC = New BoundingBox(br_pt, angle_rad, notesW, markH)
+		myBC = New BoundingBox(br_pt, angle_rad, notesW, headerH)
 		myCell = New TextCell(Database, myBC, Titles.Notes)
 		mCells.Add(myCell)
 		br_pt = br_pt + notesW * versus
@@ -316,7 +316,7 @@ Public Class BBS
 
 		Dim strings As New List(Of String)
 		' The first data row starts directly under the header.
-		prev_pt = position + markH * feedVector
+		prev_pt = position + headerH * feedVector
 		br_pt = prev_pt
 		Dim mkCell As MarkCell
 		For Each lineItem In strLineDatas

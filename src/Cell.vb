@@ -250,10 +250,10 @@ Public Class TextCell
         Next
 
         'ruoto e trasflo i testi
-        Dim toOrigin As Matrix3d = Matrix3d.Rotation(box.Angle_rad, Vector3d.ZAxis, originPoint)
+        Dim rotation As Matrix3d = Matrix3d.Rotation(box.Angle_rad, Vector3d.ZAxis, originPoint)
         Dim toBox As Matrix3d = Matrix3d.Displacement(originPoint.GetVectorTo(box.Center))
         For Each dbText As DBText In dbTexts
-            dbText.TransformBy(toOrigin)
+            dbText.TransformBy(rotation)
             dbText.TransformBy(toBox)
         Next
 

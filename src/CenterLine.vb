@@ -39,7 +39,7 @@ Public Class CenterLine
         Dim Lunghezza As Double = datiTrattoDrittoContinuo.Length
         ' A zero or negative length is rejected without changing the list.
         If Lunghezza <= 0 Then Return False
-        Dim PuntoSolChiudente As Vector3d    '             il punto iniziale e finale e creo il tratto
+        Dim VersoreChiudente As Vector3d    '             il punto iniziale e finale e creo il tratto
         Dim TangenteChiudente As Vector3d
         Dim PuntoIniz As Point3d
         Dim PuntoFin As Point3d
@@ -47,10 +47,10 @@ Public Class CenterLine
             PuntoIniz = .PointFinal
             TangenteChiudente = .TangenteFinal
         End With
-        PuntoSolChiudente = TangenteChiudente.GetNormal
+        VersoreChiudente = TangenteChiudente.GetNormal
         ' The new end lies along the normalized final tangent: end (10,0,0), tangent (2,0,0) and
         ' length 5 give (15,0,0).
-        PuntoFin = PuntoIniz + Lunghezza * PuntoSolChiudente
+        PuntoFin = PuntoIniz + Lunghezza * VersoreChiudente
         Dim MyStraightSection As New StraightSection(PuntoIniz, PuntoFin)  '             creo il tratto
         List.Add(MyStraightSection)
         Return True

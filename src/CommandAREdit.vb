@@ -198,12 +198,12 @@ Public Class CommandAREdit
                 Dim dbpoint As DBPoint = myEntityId.GetObject(OpenMode.ForRead)
                 Dim xdata As New XdataSecBar
                 xdata.Read(dbpoint)
-                Dim diameter_rebarUnit As Double = Units.Convert(xdata.Diameter_ud, _
+                Dim diameter_mm As Double = Units.Convert(xdata.Diameter_ud, _
                                                      Options.Current.Units.ModelUnit, _
                                                      UnitsValue.Millimeters)
 
                 ' The diameter prompt offers the stored diameter as its default.
-                Dim res As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Rebar, diameter_rebarUnit)
+                Dim res As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Rebar, diameter_mm)
 
                 If res.Status = PromptStatus.OK Then
                     xdata.Diameter_ud = Units.Convert(res.Value, _
@@ -268,14 +268,14 @@ Public Class CommandAREdit
         Dim line As Line = entId.GetObject(OpenMode.ForRead)
         Dim xdata As New XdataSecBars
         xdata.Read(line)
-        Dim diameter_rebarUnit As Double = Units.Convert(xdata.Diameter_ud, _
+        Dim diameter_mm As Double = Units.Convert(xdata.Diameter_ud, _
                                              Options.Current.Units.ModelUnit, _
                                              UnitsValue.Millimeters)
-        Dim resDiameter As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Rebar, diameter_rebarUnit)
+        Dim resDiameter As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Rebar, diameter_mm)
         If resDiameter.Status = PromptStatus.OK Then
 
             Dim todoasked As todo
-            Dim Spacing_rebarUnit As Double
+            Dim spacing_mm As Double
 
             ' The first prompt follows the stored mode. Fixed spacing asks for the spacing first
             ' and fixed number asks for the count first.
@@ -294,7 +294,7 @@ Public Class CommandAREdit
             ' offer the current values as defaults.
             Using mySecBars As SecBars = SecBars.GetSecBars(doc.Database, line)
                 Spacing_modelUnit = mySecBars.Spacing_ud
-                Spacing_rebarUnit = Units.Convert(Spacing_modelUnit, _
+                spacing_mm = Units.Convert(Spacing_modelUnit, _
                                                      Options.Current.Units.ModelUnit, _
                                                      UnitsValue.Millimeters)
                 NumOfBars = mySecBars.NumOfBars
@@ -306,7 +306,7 @@ Public Class CommandAREdit
             Do While (True)
                 Select Case todoasked
                     Case todo.spacing
-                        Dim resSpacing As PromptDoubleResult = EditorAutoRebar.GetSpacing_mm(doc, Spacing_rebarUnit)
+                        Dim resSpacing As PromptDoubleResult = EditorAutoRebar.GetSpacing_mm(doc, spacing_mm)
                         Select Case resSpacing.Status
                             Case PromptStatus.OK
                                 Spacing_modelUnit = Units.Convert(resSpacing.Value, _

@@ -24,12 +24,12 @@ Public Class CommandChair
         Dim ucsxdirglobal As Vector3d = HostApplicationServices.WorkingDatabase.Ucsxdir
 
         ' Get rebar diameter
-        Dim BarDiameterGlobalMillimetersResult As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Chair)
+        Dim diameterResult As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Chair)
         Dim D_m As Double ' Diameter as defined in the AREB manual. Converted from rebarUnits to model Units.
-        Select Case BarDiameterGlobalMillimetersResult.Status
+        Select Case diameterResult.Status
             Case PromptStatus.OK
                 ' Only the diameter is converted, from rebar diameter units to model units.
-                D_m = Units.Convert(BarDiameterGlobalMillimetersResult.Value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
+                D_m = Units.Convert(diameterResult.Value, Options.Current.Units.RebarDiameterUnit, Options.Current.Units.ModelUnit)
             Case PromptStatus.None
                 Exit Sub
             Case PromptStatus.Cancel

@@ -29,11 +29,11 @@ Public Class CommandMark
         Dim isOverruling As Boolean = Options.Current.Rebar.IsOverruling
         Dim haSecondaBarra As Boolean = False
         Dim lastRebarHandle As Handle
-        Dim rr As ObjectId
+        Dim rebarId As ObjectId
         Dim secondRebarHandle As Handle
         Dim Status As PromptStatus
-        Dim startPoint As Point3d
-        Dim startPoint_ucs As Point3d
+        Dim insertionPoint_ucs As Point3d
+        Dim insertionPoint As Point3d
 
         ' A preselection is used only when it is exactly one Polyline carrying rebar XData.
         Dim selected As Boolean = False
@@ -47,7 +47,7 @@ Public Class CommandMark
                     If TypeOf obj Is Polyline Then
                         If XdataRebar.ContainsRebarXData(obj) Then
                             selected = True
-                            rr = obj.Id
+                            rebarId = obj.Id
                         End If
                     End If
                     trx.Commit()
@@ -60,21 +60,21 @@ Public Class CommandMark
             Status = rebarResult1.Status
             If Status = PromptStatus.OK Then
                 selected = True
-                rr = rebarResult1.ObjectId
+                rebarId = rebarResult1.ObjectId
             Else
                 ' Any non-OK status from the rebar prompt ends the command.
                 Exit Sub
             End If
         End If
         If selected Then
-            lastRebarHandle = rr.Handle
+            lastRebarHandle = rebarId.Handle
 
             ' The loop starts at the insertion point; the "Variable" keyword goes to the
             ' second-rebar pick, which returns to the insertion point; a point goes on to the
             ' direction prompt, which draws the mark and ends the loop.
             Dim daFareEnum As daFare = daFare.startPoint
-            Dim loopCounter As Boolean = True
-            While loopCounter
+            Dim keepAsking As Boolean = True
+            While keepAsking
 
                 Select Case daFareEnum
                     Case daFare.startPoint
@@ -83,11 +83,10 @@ Public Class CommandMark
 
                         Status = pointResult1.Status
                         If Status = PromptStatus.OK Then
-                            ' Here startPoint keeps the raw UCS prompt value, used as the base
-                            ' of the direction prompt, and startPoint_ucs holds the world
-                            ' point passed to the mark.
-                            startPoint = pointResult1.Value
-                            startPoint_ucs = Utility.ToGlobal(pointResult1.Value, doc)
+                            ' The UCS value is the base of the direction prompt; the world
+                            ' point is passed to the mark.
+                            insertionPoint_ucs = pointResult1.Value
+                            insertionPoint = Utility.ToGlobal(pointResult1.Value, doc)
                             daFareEnum = daFare.endPoint
                         ElseIf Status = PromptStatus.Keyword Then
                             ' Any keyword other than "Variable" leaves the step unchanged, so
@@ -121,7 +120,7 @@ Public Class CommandMark
                         End If
                     Case daFare.endPoint
                         ' punto per determinare l'angolo
-                        Dim pointResult2 As PromptPointResult = EditorAutoRebar.GetRotation(startPoint)
+                        Dim pointResult2 As PromptPointResult = EditorAutoRebar.GetRotation(insertionPoint_ucs)
 
                         Dim endPoint As Point3d
                         Status = pointResult2.Status
@@ -135,15 +134,15 @@ Public Class CommandMark
                                 ' The mark number is taken at draw time as the first free
                                 ' number from the configured starting mark.
                                 newMark = New Mark(doc.Database, Mark.GetFreeMarkNumber(doc, Options.Current.Mark.StartingMark), grouping, lastRebarHandle, secondRebarHandle,
-                                               "", startPoint_ucs, endPoint, Options.Current.Scale, isOverruling)
+                                               "", insertionPoint, endPoint, Options.Current.Scale, isOverruling)
                             Else
                                 newMark = New Mark(doc.Database, Mark.GetFreeMarkNumber(doc, Options.Current.Mark.StartingMark), grouping, lastRebarHandle,
-                                               "", startPoint_ucs, endPoint, Options.Current.Scale, isOverruling)
+                                               "", insertionPoint, endPoint, Options.Current.Scale, isOverruling)
 
                             End If
                             newMark.DrawMe()
                             ' One mark per run; the loop ends after drawing.
-                            loopCounter = False
+                            keepAsking = False
                         ElseIf Status = PromptStatus.None Then
                             Return
                         ElseIf Status = PromptStatus.Cancel Then

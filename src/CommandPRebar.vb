@@ -34,7 +34,7 @@ Public Class CommandPRebar
         End If
 
         'Preselect
-        Dim rr As ObjectId
+        Dim polylineId As ObjectId
         Dim selected As Boolean = False
         Dim selectionResult As PromptSelectionResult = doc.Editor.SelectImplied
         If selectionResult.Status = PromptStatus.OK Then
@@ -50,7 +50,7 @@ Public Class CommandPRebar
                             selected = False
                         Else
                             selected = True
-                            rr = obj.Id
+                            polylineId = obj.Id
                         End If
                     End If
                     trx.Commit()
@@ -68,7 +68,7 @@ Public Class CommandPRebar
                 Exit Sub
             Else
                 selected = True
-                rr = rebarResult.ObjectId
+                polylineId = rebarResult.ObjectId
             End If
         End If
 
@@ -96,13 +96,13 @@ Public Class CommandPRebar
             XdataAutoRebar.RegisterAutoRebarXdataAppNames(doc.Database)
 
             'apporto modifiche
-            rebarData.Write(doc.Database, rr)
+            rebarData.Write(doc.Database, polylineId)
 
 
             'cambio layer
             Using trx = doc.TransactionManager.StartTransaction
                 ' The layer is changed after the XData is written, in its own transaction.
-                Dim poly As Polyline = rr.GetObject(OpenMode.ForWrite)
+                Dim poly As Polyline = polylineId.GetObject(OpenMode.ForWrite)
                 poly.Layer = AutoRebarLayers.BarreDinamiche.Name
                 trx.Commit()
             End Using

@@ -7,7 +7,7 @@ Public Class CommandRemove
 
     Public Shared Sub Run()
 
-        Dim newphase_i As Integer
+        Dim vertexToRemove_i As Integer
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
 
@@ -41,12 +41,12 @@ Public Class CommandRemove
             ' A pick on the first half removes the start vertex, otherwise the last. E.g. with
             ' length 1000, a pick at 400 removes vertex 0, and exactly 500 also goes to the start.
             If DistanceFromTheStart <= rebarLength / 2.0# Then
-                newphase_i = 0
+                vertexToRemove_i = 0
             Else
-                newphase_i = rebarCenterline.NumberOfVertices - 1
+                vertexToRemove_i = rebarCenterline.NumberOfVertices - 1
             End If
 
-            rebarCenterline.RemoveVertexAt(newphase_i)
+            rebarCenterline.RemoveVertexAt(vertexToRemove_i)
 
             trans.Commit()
 

@@ -25,7 +25,7 @@ Public Class CommandStirrup
         Dim hookPosition As Stirrup.HookMark = Options.Current.Rebar.StirrupHookPosition
         Dim rebarDiameter As Double
         Dim cover As Double
-        Dim insPoint_g As Point3d
+        Dim concreteCorner1_g As Point3d
         Dim hookLength As Double
 
         Dim pPrResDbl As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Stirrup)
@@ -64,14 +64,14 @@ Public Class CommandStirrup
 
                 ' The global corner goes to Stirrup, while the raw UCS point serves as the base
                 ' for the second-corner prompt.
-                insPoint_g = Utility.ToGlobal(pPrResPts.Value, doc)
+                concreteCorner1_g = Utility.ToGlobal(pPrResPts.Value, doc)
 
                 Dim pPrResPts2 As PromptPointResult = EditorAutoRebar.GetConcreteCorner2(pPrResPts.Value)
 
                 Select Case pPrResPts2.Status
                     Case PromptStatus.OK
                         Dim concreteCorner2_g As Point3d = Utility.ToGlobal(pPrResPts2.Value, doc)
-                        Dim newStirrup As New Stirrup(HostApplicationServices.WorkingDatabase, rebarDiameter, cover, insPoint_g, concreteCorner2_g, Rebar.DefaultDirection, isOverruling, rebarModality, scale, hideSettings, hookPosition, hookLength)
+                        Dim newStirrup As New Stirrup(HostApplicationServices.WorkingDatabase, rebarDiameter, cover, concreteCorner1_g, concreteCorner2_g, Rebar.DefaultDirection, isOverruling, rebarModality, scale, hideSettings, hookPosition, hookLength)
 
                         ' IsValid is false when the corners are too close for the diameter. Then
                         ' nothing is drawn and only a message is shown.

@@ -390,7 +390,7 @@ Public Class LocalDimension
         Dim sectionReferenceAngle, _
             offset_ud, _
             angle, _
-            deltXY As Double
+            deltaAngle As Double
 
         Dim offsetDiametro_ud As Double = DiameterOffset_ud
 
@@ -418,13 +418,13 @@ Public Class LocalDimension
         'Questo e' il riferimento del tratto
         sectionReferenceAngle = AngleFromVaToVb(Vector3d.XAxis, tangenteAR)
         'Modifico il riferimento per capire il lato della quota
-        deltXY = sectionReferenceAngle - ReferenceAngle
+        deltaAngle = sectionReferenceAngle - ReferenceAngle
         ' The section's angle minus the reference angle is brought into 0..2π; between 90° and
         ' 270° the label would read upside down, so it is turned by π. Example: section at
         ' 200°, reference 0° gives 200°, inverted, rotation 380°, which reads as 20°. Section
         ' at 10°, reference 350° gives −340° + 360° = 20°, not inverted.
-        If deltXY < 0 Then deltXY = 2 * PI + deltXY
-        If PI / 2 < deltXY And deltXY < 3 * PI / 2 Then
+        If deltaAngle < 0 Then deltaAngle = 2 * PI + deltaAngle
+        If PI / 2 < deltaAngle And deltaAngle < 3 * PI / 2 Then
             latoIsInverted = True
         Else
             latoIsInverted = False
@@ -686,32 +686,32 @@ Public Class LocalDimension
 
     Private Sub SetMeCurved()
 
-        Dim sectionArcLenth As CurvedSection = Section
+        Dim arcSection As CurvedSection = Section
         Dim degAngolo, rad As Double
 
-        rad = Abs(sectionArcLenth.AngoloDiDeviazioneConSegno)
+        rad = Abs(arcSection.AngoloDiDeviazioneConSegno)
         degAngolo = 180 / PI * rad
-        Dim sign As Integer = Math.Sign(sectionArcLenth.AngoloDiDeviazioneConSegno)
+        Dim sign As Integer = Math.Sign(arcSection.AngoloDiDeviazioneConSegno)
         Dim ang, ang2 As Double
         Dim rebarLen2 As Double
         Dim puntoMedio As Point3d
 
-        Dim r As Double = sectionArcLenth.Arco3d.Radius
+        Dim r As Double = arcSection.Arco3d.Radius
         ' Example: a 90° bend with r = 40 gives rebarLen2 = π/2 × 40 ≈ 62.83, printed as
         ' 62.8 with Factor 1 and one digit.
         rebarLen2 = rad * r
-        Dim nss As String
+        Dim angleText As String
         Dim facRotazione As Double
 
-        Dim s As String = Round(Factor * r, mDigits).ToString
+        Dim radiusText As String = Round(Factor * r, mDigits).ToString
         ' The angle is always printed in whole degrees, whatever Digits says.
-        nss = Round(degAngolo, 0).ToString
-        Dim ns2 As String = Round(Factor * rebarLen2, mDigits).ToString
+        angleText = Round(degAngolo, 0).ToString
+        Dim lengthText As String = Round(Factor * rebarLen2, mDigits).ToString
         ' The radius to the arc start is turned by half the signed bend about Z around the
         ' centre, giving the radius to the arc midpoint. This assumes the arc lies in a plane
         ' normal to Z.
-        Dim linCo As New LineSegment3d(sectionArcLenth.Arco3d.Center, sectionArcLenth.PointInitial)
-        linCo.RotateBy(0.5 * sectionArcLenth.AngoloDiDeviazioneConSegno, Vector3d.ZAxis, sectionArcLenth.Arco3d.Center)
+        Dim linCo As New LineSegment3d(arcSection.Arco3d.Center, arcSection.PointInitial)
+        linCo.RotateBy(0.5 * arcSection.AngoloDiDeviazioneConSegno, Vector3d.ZAxis, arcSection.Arco3d.Center)
         puntoMedio = linCo.EndPoint
         ' d1 is the unit radial direction out of the arc at its midpoint, and d2 = d1 × Z is
         ' the arc's direction there; the label is laid along d2.
@@ -742,13 +742,13 @@ Public Class LocalDimension
         'sistemo il testo        
         Select Case ViewMode
             Case ViewModality.AngleOnly
-                mText.TextString = nss & "°"
+                mText.TextString = angleText & "°"
             Case ViewModality.AngleRadius
-                mText.TextString = "R" & s & "-" & nss & "°"
+                mText.TextString = "R" & radiusText & "-" & angleText & "°"
             Case ViewModality.Hide
                 mText.TextString = ""
             Case ViewModality.LengthAngleRadius
-                mText.TextString = "R" & s & "-" & nss & "°-L" & ns2
+                mText.TextString = "R" & radiusText & "-" & angleText & "°-L" & lengthText
 
         End Select
 
@@ -756,17 +756,17 @@ Public Class LocalDimension
         mText.Rotation = ang
 
 
-        Dim offset As Double
+        Dim spessore_ud As Double
 
         If Modality = Rebar.Modality.Thin Then
-            offset = 0.0
+            spessore_ud = 0.0
         Else
-            offset = Diameter_ud
+            spessore_ud = Diameter_ud
         End If
 
         Dim al As Integer = mText.TextString.Length
 
-        Dim distGamba_txt As Double = mText.TextString.Length * 0.75 * mText.Height
+        Dim lunghezzaTesto As Double = mText.TextString.Length * 0.75 * mText.Height
         Dim point As Point3d = puntoMedio
 
         Select Case SideAB
@@ -774,10 +774,10 @@ Public Class LocalDimension
                 ' As for straight pieces, the text moves out along d1 by half the thickness
                 ' plus UnitarOffset text heights, one more height when below. It then moves
                 ' back half the estimated text length along d2. Example: "R40-90°-L126" (12
-                ' characters) at height 2.5 has distGamba_txt = 22.5 and is shifted 11.25.
-                point = puntoMedio + (0.5 * offset + UnitarOffset * mText.Height) * d1 + (0.5 * distGamba_txt * -d2)
+                ' characters) at height 2.5 has lunghezzaTesto = 22.5 and is shifted 11.25.
+                point = puntoMedio + (0.5 * spessore_ud + UnitarOffset * mText.Height) * d1 + (0.5 * lunghezzaTesto * -d2)
             Case SideAB.below
-                point = puntoMedio + (0.5 * offset + (1 + UnitarOffset) * mText.Height) * d1 + (0.5 * distGamba_txt * d2)
+                point = puntoMedio + (0.5 * spessore_ud + (1 + UnitarOffset) * mText.Height) * d1 + (0.5 * lunghezzaTesto * d2)
         End Select
         mText.Position = point
 

@@ -311,7 +311,7 @@ Public Class MarkObjects
         Dim v1 As Vector3d
         Dim vX As Vector3d
         ' A zero-length leader has no direction to normalise, so the X axis is used instead. v1 is
-        ' then a zero vector at the recomputation below, lineBusyLength is negative, and texts
+        ' then a zero vector at the recomputation below, freeLength is negative, and texts
         ' after the first are stacked.
         If p1.Equals(p2) Then
             vX = Vector3d.XAxis
@@ -336,7 +336,7 @@ Public Class MarkObjects
         ' Recomputed because v1 is not set when p1 equals p2.
         v1 = p1.GetVectorTo(p2)
         ' Length left for texts after the symbol and one deltaLineX gap.
-        Dim lineBusyLength As Double = v1.Length - (mAR_sym.SymbolWidth + deltaLineX)
+        Dim freeLength As Double = v1.Length - (mAR_sym.SymbolWidth + deltaLineX)
         Dim l As List(Of Double) = New List(Of Double)
         Dim DBTextList As List(Of DBText) = New List(Of DBText)
         '   Preparo le stringhe da visualizzare nelle call
@@ -369,7 +369,7 @@ Public Class MarkObjects
             ' Either every text fits and they sit in one row along the leader, each after the
             ' previous width plus deltaLineX. Or each goes below the previous one by one text
             ' height plus 2*markOffset_du.
-            If textsLength <= lineBusyLength Then
+            If textsLength <= freeLength Then
                 DBTextList(k - 1).Position = DBTextList(k - 2).Position + (l(k - 2) + deltaLineX) * vX
             Else
                 DBTextList(k - 1).Position = DBTextList(k - 2).Position - (textHeigth_ud + 2 * markOffset_du) * vY
@@ -671,20 +671,20 @@ Public Class MarkSymbol
         Dim cSimbolDiameter As Double = textHeight_ud + 2 * gap
         ' The outline widens only when the number plus 2*r is wider than the circle. With height
         ' 2.5 and UnitarOffset 0.2: gap 0.5, r 0.625, diameter 3.5. A number 4 wide then gives
-        ' width 5.25 and odd 1.75.
+        ' width 5.25 and straightLength 1.75.
         Dim cSimbolWidth As Double = Math.Max(cSimbolDiameter, textLen + 2 * r)
         mHeigh = cSimbolDiameter
         mWidth = cSimbolWidth
-        Dim odd As Double = cSimbolWidth - cSimbolDiameter
-        Dim pia As Point2d = Point2d.Origin - 0.5 * odd * Vector2d.XAxis + 0.5 * cSimbolDiameter * Vector2d.YAxis
-        Dim pib As Point2d = Point2d.Origin + 0.5 * odd * Vector2d.XAxis + 0.5 * cSimbolDiameter * Vector2d.YAxis
+        Dim straightLength As Double = cSimbolWidth - cSimbolDiameter
+        Dim pia As Point2d = Point2d.Origin - 0.5 * straightLength * Vector2d.XAxis + 0.5 * cSimbolDiameter * Vector2d.YAxis
+        Dim pib As Point2d = Point2d.Origin + 0.5 * straightLength * Vector2d.XAxis + 0.5 * cSimbolDiameter * Vector2d.YAxis
         Dim pfb As Point2d = pib - cSimbolDiameter * Vector2d.YAxis
         Dim pfa As Point2d = pia - cSimbolDiameter * Vector2d.YAxis
         'Creaiamo la polyline
         mCircleSymbol = New Polyline
         ' Vertices 1 and 3 carry a bulge of -1, a half circle. The closed outline is two straight
-        ' sides of length odd joined by round ends of diameter cSimbolDiameter. When odd is 0 it
-        ' is a plain circle.
+        ' sides of length straightLength joined by round ends of diameter cSimbolDiameter. When
+        ' straightLength is 0 it is a plain circle.
         mCircleSymbol.AddVertexAt(0, pia, 0, 0, 0)
         mCircleSymbol.AddVertexAt(1, pib, -1, 0, 0)
         mCircleSymbol.AddVertexAt(2, pfb, 0, 0, 0)

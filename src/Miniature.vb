@@ -171,10 +171,10 @@ Public Class Miniature
         '*********************************************************
         Dim basePoint As Point3d = GetBasePoint(tmpRebar2.DBObjectCollection)
 
-        Dim extentsX As Extents3d = GetExtents(tmpRebar2.DBObjectCollection)
+        Dim extents As Extents3d = GetExtents(tmpRebar2.DBObjectCollection)
 
-        Dim deltaX As Double = extentsX.MaxPoint.X - extentsX.MinPoint.X
-        Dim deltaY As Double = extentsX.MaxPoint.Y - extentsX.MinPoint.Y
+        Dim deltaX As Double = extents.MaxPoint.X - extents.MinPoint.X
+        Dim deltaY As Double = extents.MaxPoint.Y - extents.MinPoint.Y
         Dim targetPoint As Point3d = GetTargetPoint(deltaX, deltaY, Me.InnerBoundingBox)
 
         '*********************************************************
@@ -346,10 +346,10 @@ Public Class Miniature
                                     ByVal sourceHeigh As Double, _
                                     ByVal targetBoundingBox As BoundingBox) As Point3d
 
-        Dim base_fa As Double = targetBoundingBox.Base_ud
-        Dim egidht_fa As Double = targetBoundingBox.Height_ud
-        Dim deltaX As Double = 0.5 * (base_fa - sourceBase)
-        Dim deltaY As Double = 0.5 * (egidht_fa - sourceHeigh)
+        Dim targetBase As Double = targetBoundingBox.Base_ud
+        Dim targetHeight As Double = targetBoundingBox.Height_ud
+        Dim deltaX As Double = 0.5 * (targetBase - sourceBase)
+        Dim deltaY As Double = 0.5 * (targetHeight - sourceHeigh)
 
         Dim o As Point3d = targetBoundingBox.TopLeftCorner
         Dim vx As Vector3d = o.GetVectorTo(targetBoundingBox.TopRightCorner).GetNormal

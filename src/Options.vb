@@ -364,9 +364,9 @@ Public Class Options
       ''' </summary>
       Public Shared Function BendingRadius_ud(ByVal diameter_ud As Double) As Double
         Dim bendRadius_ud As Double
-        Dim spc10mm_ud As Double = zalranex.AutoRebar.Units.Convert(16.0, UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
+        Dim diameter16mm_ud As Double = zalranex.AutoRebar.Units.Convert(16.0, UnitsValue.Millimeters, Options.Current.Units.ModelUnit)
         ' The boundary is inclusive, so a bar of exactly 16 mm uses the 4·d factor.
-        If diameter_ud <= spc10mm_ud Then
+        If diameter_ud <= diameter16mm_ud Then
           bendRadius_ud = 4.0 * (diameter_ud)
         Else
           bendRadius_ud = 7.0 * (diameter_ud)

@@ -151,8 +151,8 @@ Public Class Rebar
             Dim myConversionFactorMassaVolumica As Double = Units.Convert(1, Options.Current.Units.ModelUnit, UnitsValue.Meters)
             ' Converts 1 kg into the configured unit of mass, so the result comes out in that
             ' unit.
-            Dim myConversionFactorIntoKg As Double = Units.Convert(1, UnitsOfMass.Kilograms, Options.Current.Units.UnitOfMass)
-            Return myConversionFactorIntoKg * 7850 * myConversionFactorMassaVolumica ^ 3 * Volume_ud
+            Dim myConversionFactorFromKg As Double = Units.Convert(1, UnitsOfMass.Kilograms, Options.Current.Units.UnitOfMass)
+            Return myConversionFactorFromKg * 7850 * myConversionFactorMassaVolumica ^ 3 * Volume_ud
         End Get
     End Property
     '
@@ -979,12 +979,12 @@ Public Class Rebar
             Dim SignedAngle As Double = SignedAngleFromVaToVb(myLastSectionTangent, myNewTangent)
             Dim myLastSectionLength As Double = myPenultimateSection.Lunghezza
             Dim myOverruledLastSectionLength As Double = myLastSection.Lunghezza
-            Dim myCurvedSectionLength As Double = myLastPoint_p.DistanceTo(input_p)
+            Dim myDistanceToInput As Double = myLastPoint_p.DistanceTo(input_p)
             Dim bulgeDistance As Double = GetBulgeDistanceForAngle(SignedAngle, myBending)
             ' The fillet must start inside the previous straight and end before the input
             ' point. Otherwise it returns False with nothing changed. The check uses the
             ' CenterLine section length.
-            If bulgeDistance >= myLastSectionLength Or bulgeDistance >= myCurvedSectionLength Then Return False
+            If bulgeDistance >= myLastSectionLength Or bulgeDistance >= myDistanceToInput Then Return False
             ' The fillet start is pulled back along the incoming tangent. Example: corner
             ' (10,0), tangent (1,0), distance 2 gives (8,0).
             Dim curvedSectionBeginPoint As Point3d = myLastPoint_p - bulgeDistance * myLastSectionTangent

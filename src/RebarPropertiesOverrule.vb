@@ -15,8 +15,8 @@ Public Class RebarPropertiesOverrule
     Dim pl As Polyline = entity
     Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
     Dim currentRebar As Rebar = Rebar.GetRebar(doc.Database, pl)
-    Dim valDiameterUd, valDiameterMu, valLengthUd, valLengthMu As String
-    Dim strDiameterUd, strDiameterMu, strLengthUd, strLengthMu As String
+    Dim valDiameterUd, valCrossSection, valLengthUd, valLengthMu As String
+    Dim strDiameterUd, strCrossSectionUnit, strMassUnit, strLengthMu As String
     Dim strMass As String
     Dim strModality As String
     Dim strInclude As String
@@ -27,15 +27,15 @@ Public Class RebarPropertiesOverrule
     ' The area is rounded with the diameter digits. Its label is the diameter unit's short name
     ' followed by "2".
     dtemp = Math.Round(currentRebar.CrossSection(Options.Current.Units.ModelUnit, Options.Current.Units.RebarDiameterUnit), CInt(Options.Current.Digits.RebarDiameterDigits))
-    valDiameterMu = dtemp.ToString
-    strDiameterMu = Units.ShortName(Options.Current.Units.RebarDiameterUnit) & "2"
+    valCrossSection = dtemp.ToString
+    strCrossSectionUnit = Units.ShortName(Options.Current.Units.RebarDiameterUnit) & "2"
     dtemp = Math.Round(Units.Convert(currentRebar.Length_ud, Options.Current.Units.ModelUnit, Options.Current.Units.RebarTotalLengthUnit), CInt(Options.Current.Digits.RebarTotalLengthDigits))
     valLengthMu = dtemp.ToString
     strLengthMu = Units.ShortName(Options.Current.Units.RebarTotalLengthUnit)
     ' The rounded Double is converted to String implicitly, so the decimal separator follows the
-    ' current culture. strLengthUd receives the mass unit name.
+    ' current culture.
     strMass = Math.Round(currentRebar.Mass(Options.Current.Units.ModelUnit, Options.Current.Units.UnitOfMass), CInt(Options.Current.Digits.SingleRebarMassDigits))
-    strLengthUd = Units.ShortName(Options.Current.Units.UnitOfMass)
+    strMassUnit = Units.ShortName(Options.Current.Units.UnitOfMass)
     strModality = currentRebar.CurrentModality.ToString()
     strInclude = currentRebar.IncludeLocalDimensions.ToString()
     ' Every value is copied into a string before Dispose, so the message built below reads
@@ -44,8 +44,8 @@ Public Class RebarPropertiesOverrule
 
     ' Lines in this listing are separated by vbLf, while the mark and callout listings use
     ' vbCrLf.
-    Dim strMessage As String = "               REBAR:" & vbLf & "                   Handle: " & pl.Handle.ToString() & vbLf & "                   Diameter: " & valDiameterUd & " " & strDiameterUd & vbLf & "                   Cross section: " & valDiameterMu &
-                               " " & strDiameterMu & vbLf & "                   Length: " & valLengthMu & " " & strLengthMu & vbLf & "                   Mass: " & strMass & " " & strLengthUd & vbLf & "                   Modality: " & strModality & vbLf &
+    Dim strMessage As String = "               REBAR:" & vbLf & "                   Handle: " & pl.Handle.ToString() & vbLf & "                   Diameter: " & valDiameterUd & " " & strDiameterUd & vbLf & "                   Cross section: " & valCrossSection &
+                               " " & strCrossSectionUnit & vbLf & "                   Length: " & valLengthMu & " " & strLengthMu & vbLf & "                   Mass: " & strMass & " " & strMassUnit & vbLf & "                   Modality: " & strModality & vbLf &
                                "                   Include local dimensions: " & strInclude
     doc.Editor.WriteMessage(strMessage)
 

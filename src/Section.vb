@@ -235,13 +235,13 @@ Public Class CurvedSection : Inherits Section
                                 indicePositivita * Vector3d.ZAxis)
 
                 'Craft the Arc3d
-                Dim ArcAuto As Boolean
+                Dim isClockWise As Boolean
                 If indicePositivita > 0 Then
-                    ArcAuto = True
+                    isClockWise = True
                 Else
-                    ArcAuto = False
+                    isClockWise = False
                 End If
-                Dim arc2d As New CircularArc2d(center_p, radius, startAngle, endAngle, Utility.To2d(startDiff), ArcAuto)
+                Dim arc2d As New CircularArc2d(center_p, radius, startAngle, endAngle, Utility.To2d(startDiff), isClockWise)
 
                 Dim arc3d As New CircularArc3d(Utility.To3d(center_p), indicePositivita * Vector3d.ZAxis, startDiff, radius, _
                                         startAngle, endAngle)

@@ -207,8 +207,8 @@ Public Class Stirrup
         Dim stirrupOrigin As Point3d
         Dim stirrupReferenceXAxis As Vector3d
         Dim concreteCorner1_WCSaligned, concreteCorner2_WCSaligned As Point3d
-        Dim stirrupHeight_ud, stirrupWidth_ud, stirrupXOffset_ud As Double
-        Dim stirrupHookLength_ud As Double
+        Dim stirrupHeight_ud, stirrupWidth_ud, sideAcrossAxis_ud As Double
+        Dim sideAlongAxis_ud As Double
 
         Dim vy As Vector3d
         Dim t As Matrix3d
@@ -242,30 +242,30 @@ Public Class Stirrup
         stirrupHeight_ud = h - (2 * cover_ud) - diameter_ud
 
         ' Each case puts the origin at the inner corner of the hook and picks the axis for the
-        ' first side. stirrupHookLength_ud holds the side running along that axis and
-        ' stirrupXOffset_ud holds the other side; GetRebar receives them as width and height. An
+        ' first side. sideAlongAxis_ud holds the side running along that axis and
+        ' sideAcrossAxis_ud holds the other side; GetRebar receives them as width and height. An
         ' unlisted HookMark leaves all four values at their defaults.
         Select Case hookMark
             Case HookMark.TopLeft
                 stirrupOrigin = New Point3d(outlineXmin + m, outlineYmax - m, 0)
                 stirrupReferenceXAxis = Vector3d.XAxis
-                stirrupHookLength_ud = stirrupWidth_ud
-                stirrupXOffset_ud = stirrupHeight_ud
+                sideAlongAxis_ud = stirrupWidth_ud
+                sideAcrossAxis_ud = stirrupHeight_ud
             Case HookMark.TopRight
                 stirrupOrigin = New Point3d(outlineXmax - m, outlineYmax - m, 0)
                 stirrupReferenceXAxis = -Vector3d.YAxis
-                stirrupHookLength_ud = stirrupHeight_ud
-                stirrupXOffset_ud = stirrupWidth_ud
+                sideAlongAxis_ud = stirrupHeight_ud
+                sideAcrossAxis_ud = stirrupWidth_ud
             Case HookMark.BottomLeft
                 stirrupOrigin = New Point3d(outlineXmin + m, outlineYmin + m, 0)
                 stirrupReferenceXAxis = Vector3d.YAxis
-                stirrupHookLength_ud = stirrupHeight_ud
-                stirrupXOffset_ud = stirrupWidth_ud
+                sideAlongAxis_ud = stirrupHeight_ud
+                sideAcrossAxis_ud = stirrupWidth_ud
             Case HookMark.BottomRight
                 stirrupOrigin = New Point3d(outlineXmax - m, outlineYmin + m, 0)
                 stirrupReferenceXAxis = -Vector3d.XAxis
-                stirrupHookLength_ud = stirrupWidth_ud
-                stirrupXOffset_ud = stirrupHeight_ud
+                sideAlongAxis_ud = stirrupWidth_ud
+                sideAcrossAxis_ud = stirrupHeight_ud
         End Select
 
         ' Trasforma lo stirrup rispetto al sistema di collocamento
@@ -277,7 +277,7 @@ Public Class Stirrup
         sx = stirrupReferenceXAxis.TransformBy(t)
 
         ' Create the Rebar object
-        mRebar = GetRebar(so, sx, stirrupHookLength_ud, stirrupXOffset_ud, hookLength_ud)
+        mRebar = GetRebar(so, sx, sideAlongAxis_ud, sideAcrossAxis_ud, hookLength_ud)
 
         ' When the rebar is Nothing, DrawMe and EraseMe do nothing.
         Me.mIsValid = mRebar IsNot Nothing

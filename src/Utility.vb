@@ -366,8 +366,8 @@ Public Class Utility
 	Public Shared Function UcsAngle(ByVal myDocument As Document) As Double
 		' Only the rotation of the UCS X direction about world Z is captured here. This is the
 		' offset that both angle overloads of ToGlobal and ToLocal add or subtract.
-		Dim vectorZero As New Vector3d(1, 0, 0)
-		Return AngleFromVaToVb(vectorZero, myDocument.Database.Ucsxdir)
+		Dim xAxis As New Vector3d(1, 0, 0)
+		Return AngleFromVaToVb(xAxis, myDocument.Database.Ucsxdir)
 	End Function
 #End Region
 #Region "BulgeCalculation"
@@ -984,8 +984,8 @@ Public Class Utility
 			Dim lineaPerpendicolare As New Line3d(arco.Center, Vp)
 			' IntersectWith on the arc returns only points lying on the arc. The perpendicular
 			' line crosses the full circle twice but meets the half arc once.
-			Dim ArcIsOnFull As Point3d() = arco.IntersectWith(lineaPerpendicolare)
-			Return ArcIsOnFull(ArcIsOnFull.Length - 1)
+			Dim intersezioni As Point3d() = arco.IntersectWith(lineaPerpendicolare)
+			Return intersezioni(intersezioni.Length - 1)
 		End If
 
 		' This infinite line meets the circle at the midpoints of both the minor and the major
