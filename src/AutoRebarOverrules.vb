@@ -92,7 +92,7 @@ Public Class AutoRebarOverrules
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Polyline)), mRebarDrawableOverrule, False)
     ' The filter limits the overrule to polylines that carry XData under "AReb.Rebar". Without
     ' it, every polyline in the drawing would be drawn, exploded and listed as a bar.
-    mRebarDrawableOverrule.SetXDataFilter("AReb.Rebar")
+    mRebarDrawableOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameRebar)
   End Sub
 
   Protected Friend Shared Sub RegisterRebarOsnapOverrule()
@@ -101,7 +101,7 @@ Public Class AutoRebarOverrules
     End If
     mRebarOsnapOverrule = New RebarOsnapOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Polyline)), mRebarOsnapOverrule, False)
-    mRebarOsnapOverrule.SetXDataFilter("AReb.Rebar")
+    mRebarOsnapOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameRebar)
   End Sub
   Protected Friend Shared Sub RegisterRebarExplodeOverrule()
     If mRebarExplodeOverrule IsNot Nothing Then
@@ -109,7 +109,7 @@ Public Class AutoRebarOverrules
     End If
     mRebarExplodeOverrule = New RebarExplodeOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Polyline)), mRebarExplodeOverrule, False)
-    mRebarExplodeOverrule.SetXDataFilter("AReb.Rebar")
+    mRebarExplodeOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameRebar)
   End Sub
   Protected Friend Shared Sub RegisterRebarPropertiesOverrule()
     If mRebarPropertiesOverrule IsNot Nothing Then
@@ -117,7 +117,7 @@ Public Class AutoRebarOverrules
     End If
     mRebarPropertiesOverrule = New RebarPropertiesOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Polyline)), mRebarPropertiesOverrule, False)
-    mRebarPropertiesOverrule.SetXDataFilter("AReb.Rebar")
+    mRebarPropertiesOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameRebar)
   End Sub
 
 
@@ -129,7 +129,7 @@ Public Class AutoRebarOverrules
     ' Marks, callouts and section-bar lines are all Line entities. Only the XData application
     ' name set after each AddOverrule decides which of these overrules handles a given line.
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mMarkDrawableOverrule, False)
-    mMarkDrawableOverrule.SetXDataFilter("AReb.Mark")
+    mMarkDrawableOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameMark)
   End Sub
   Protected Friend Shared Sub RegisterMarkExplodeOverrule()
     If mMarkExplodeOverrule IsNot Nothing Then
@@ -137,7 +137,7 @@ Public Class AutoRebarOverrules
     End If
     mMarkExplodeOverrule = New MarkExplodeOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mMarkExplodeOverrule, False)
-    mMarkExplodeOverrule.SetXDataFilter("AReb.Mark")
+    mMarkExplodeOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameMark)
   End Sub
   Protected Friend Shared Sub RegisterMarkPropertiesOverrule()
     If mMarkPropertiesOverrule IsNot Nothing Then
@@ -145,7 +145,7 @@ Public Class AutoRebarOverrules
     End If
     mMarkPropertiesOverrule = New MarkPropertiesOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mMarkPropertiesOverrule, False)
-    mMarkPropertiesOverrule.SetXDataFilter("AReb.Mark")
+    mMarkPropertiesOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameMark)
   End Sub
 
 
@@ -155,7 +155,7 @@ Public Class AutoRebarOverrules
     End If
     mCallDrawableOverrule = New CallDrawableOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mCallDrawableOverrule, False)
-    mCallDrawableOverrule.SetXDataFilter("AReb.Call")
+    mCallDrawableOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameCall)
   End Sub
   Protected Friend Shared Sub RegisterCallExplodeOverrule()
     If mCallExplodeOverrule IsNot Nothing Then
@@ -163,7 +163,7 @@ Public Class AutoRebarOverrules
     End If
     mCallExplodeOverrule = New CallExplodeOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mCallExplodeOverrule, False)
-    mCallExplodeOverrule.SetXDataFilter("AReb.Call")
+    mCallExplodeOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameCall)
   End Sub
   Protected Friend Shared Sub RegisterCallPropertiesOverrule()
     If mCallPropertiesOverrule IsNot Nothing Then
@@ -171,7 +171,7 @@ Public Class AutoRebarOverrules
     End If
     mCallPropertiesOverrule = New CallPropertiesOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mCallPropertiesOverrule, False)
-    mCallPropertiesOverrule.SetXDataFilter("AReb.Call")
+    mCallPropertiesOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameCall)
   End Sub
 
   Protected Friend Shared Sub RegisterSecBarDrawableOverrule()
@@ -182,7 +182,7 @@ Public Class AutoRebarOverrules
     ' A single section bar is stored as a point, so its two overrules target DBPoint rather than
     ' Line.
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(DBPoint)), mSecBarDrawableOverrule, False)
-    mSecBarDrawableOverrule.SetXDataFilter("AReb.SecBar")
+    mSecBarDrawableOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameSecBar)
   End Sub
   Protected Friend Shared Sub RegisterSecBarExplodeOverrule()
     If mSecBarExplodeOverrule IsNot Nothing Then
@@ -190,7 +190,7 @@ Public Class AutoRebarOverrules
     End If
     mSecBarExplodeOverrule = New SecBarExplodeOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(DBPoint)), mSecBarExplodeOverrule, False)
-    mSecBarExplodeOverrule.SetXDataFilter("AReb.SecBar")
+    mSecBarExplodeOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameSecBar)
   End Sub
   Protected Friend Shared Sub RegisterSecBarsDrawableOverrule()
     If mSecBarsDrawableOverrule IsNot Nothing Then
@@ -200,7 +200,7 @@ Public Class AutoRebarOverrules
     ' The "AReb.SecBars" filter keeps these overrules apart from the mark and callout overrules
     ' that are also attached to Line.
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mSecBarsDrawableOverrule, False)
-    mSecBarsDrawableOverrule.SetXDataFilter("AReb.SecBars")
+    mSecBarsDrawableOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameSecBars)
   End Sub
   Protected Friend Shared Sub RegisterSecBarsExplodeOverrule()
     If mSecBarsExplodeOverrule IsNot Nothing Then
@@ -208,7 +208,7 @@ Public Class AutoRebarOverrules
     End If
     mSecBarsExplodeOverrule = New SecBarsExplodeOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mSecBarsExplodeOverrule, False)
-    mSecBarsExplodeOverrule.SetXDataFilter("AReb.SecBars")
+    mSecBarsExplodeOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameSecBars)
   End Sub
   Protected Friend Shared Sub RegisterSecBarsPropertiesOverrule()
     If mSecBarsPropertiesOverrule IsNot Nothing Then
@@ -216,6 +216,6 @@ Public Class AutoRebarOverrules
     End If
     mSecBarsPropertiesOverrule = New SecBarsPropertiesOverrule()
     Autodesk.AutoCAD.Runtime.Overrule.AddOverrule(Autodesk.AutoCAD.Runtime.RXObject.GetClass(GetType(Line)), mSecBarsPropertiesOverrule, False)
-    mSecBarsPropertiesOverrule.SetXDataFilter("AReb.SecBars")
+    mSecBarsPropertiesOverrule.SetXDataFilter(XdataAutoRebar.XdataAppNameSecBars)
   End Sub
 End Class

@@ -514,7 +514,7 @@ Public Class BBS
 				lungh = L.Quantity * L.Length1_mm
 			End If
 			'steel density 7850 kg/m3, mm --> m
-			L.Mass_kg = 7850 * Math.PI * Math.Pow((L.Diameter_mm / 1000), 2) / 4 * (lungh / 1000)
+			L.Mass_kg = Constants.SteelWeight_kgm3 * Math.PI * Math.Pow((L.Diameter_mm / 1000), 2) / 4 * (lungh / 1000)
 			L.Notes = input.Mark.Notes
 			res.Add(L)
 		Next

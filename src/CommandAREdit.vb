@@ -22,7 +22,7 @@ Public Class CommandAREdit
                     If TypeOf ent Is Polyline Then
                         If XdataRebar.ContainsRebarXData(DirectCast(ent, Polyline)) Then
                             isAutoRebarObject = True
-                            myRegAppName = "AReb.Rebar"
+                            myRegAppName = XdataAutoRebar.XdataAppNameRebar
                             myEntityId = DirectCast(ent, DBObject).Id
                         End If
 
@@ -32,21 +32,21 @@ Public Class CommandAREdit
                         ' and the first match chooses the editor.
                         If XdataMark.ContainsMarkXData(DirectCast(ent, Line)) Then
                             isAutoRebarObject = True
-                            myRegAppName = "AReb.Mark"
+                            myRegAppName = XdataAutoRebar.XdataAppNameMark
                             myEntityId = DirectCast(ent, DBObject).Id
                         ElseIf XdataCall.ContainsCallXData(DirectCast(ent, Line)) Then
                             isAutoRebarObject = True
-                            myRegAppName = "AReb.Call"
+                            myRegAppName = XdataAutoRebar.XdataAppNameCall
                             myEntityId = DirectCast(ent, DBObject).Id
                         ElseIf XdataSecBars.ContainsSecBarsXData(DirectCast(ent, Line)) Then
                             isAutoRebarObject = True
-                            myRegAppName = "AReb.SecBars"
+                            myRegAppName = XdataAutoRebar.XdataAppNameSecBars
                             myEntityId = DirectCast(ent, DBObject).Id
                         End If
                     ElseIf TypeOf ent Is DBPoint Then
                         If XdataSecBar.ContainsSecBarXData(DirectCast(ent, DBPoint)) Then
                             isAutoRebarObject = True
-                            myRegAppName = "AReb.SecBar"
+                            myRegAppName = XdataAutoRebar.XdataAppNameSecBar
                             myEntityId = DirectCast(ent, DBObject).Id
                         End If
                     End If
@@ -151,7 +151,7 @@ Public Class CommandAREdit
 
         Using tr As Transaction = doc.TransactionManager.StartTransaction
 
-            If myRegAppName = "AReb.Rebar" Then
+            If myRegAppName = XdataAutoRebar.XdataAppNameRebar Then
                 'Crea un'istanza della classe Rebar rappresentata dal poliline
                 Dim myPoly As Polyline = myEntityId.GetObject(OpenMode.ForRead)
                 Dim xdata As New XdataRebar
@@ -167,7 +167,7 @@ Public Class CommandAREdit
                     End If
                 End Using
 
-            ElseIf myRegAppName = "AReb.Mark" Then
+            ElseIf myRegAppName = XdataAutoRebar.XdataAppNameMark Then
                 Dim lineMark As Line = myEntityId.GetObject(OpenMode.ForRead)
                 Dim xdata As New XdataMark
                 xdata.Read(lineMark)
@@ -182,7 +182,7 @@ Public Class CommandAREdit
                 End Using
 
 
-            ElseIf myRegAppName = "AReb.Call" Then
+            ElseIf myRegAppName = XdataAutoRebar.XdataAppNameCall Then
                 Dim lineCall As Line = myEntityId.GetObject(OpenMode.ForRead)
                 Dim xdata As New XdataCall
                 xdata.Read(lineCall)
@@ -194,7 +194,7 @@ Public Class CommandAREdit
                     End If
                 End Using
 
-            ElseIf myRegAppName = "AReb.SecBar" Then
+            ElseIf myRegAppName = XdataAutoRebar.XdataAppNameSecBar Then
                 Dim dbpoint As DBPoint = myEntityId.GetObject(OpenMode.ForRead)
                 Dim xdata As New XdataSecBar
                 xdata.Read(dbpoint)
@@ -212,7 +212,7 @@ Public Class CommandAREdit
                     xdata.Write(doc.Database, myEntityId)
                 End If
 
-            ElseIf myRegAppName = "AReb.SecBars" Then
+            ElseIf myRegAppName = XdataAutoRebar.XdataAppNameSecBars Then
 
                 SetSecBars(doc, myEntityId)
 

@@ -211,9 +211,9 @@ Public Class CommandAROptions
         Dim NewDimPaperTexth As Double
         If Not IsNumeric(MyDimPaperText) Then
             ' For example "abc" gives 2, "0" gives 2 and "3.5" gives 3.5.
-            NewDimPaperTexth = 2
+            NewDimPaperTexth = Options.Defaults.LocalDimension.TextHeight_pa
         ElseIf CDbl(MyDimPaperText) <= 0 Then
-            NewDimPaperTexth = 2
+            NewDimPaperTexth = Options.Defaults.LocalDimension.TextHeight_pa
         Else
             NewDimPaperTexth = CDbl(MyDimPaperText)
         End If
@@ -225,9 +225,9 @@ Public Class CommandAROptions
         Dim NewUnitarOffset As Double
         If Not IsNumeric(MyUnitarOffset) Then
             ' For example "" gives 0.3, "-1" gives 0.3 and "0.5" gives 0.5.
-            NewUnitarOffset = 0.3
+            NewUnitarOffset = Options.Defaults.LocalDimension.UnitarOffset
         ElseIf CDbl(MyUnitarOffset) <= 0 Then
-            NewUnitarOffset = 0.3
+            NewUnitarOffset = Options.Defaults.LocalDimension.UnitarOffset
         Else
             NewUnitarOffset = CDbl(MyUnitarOffset)
         End If

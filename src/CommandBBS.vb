@@ -19,7 +19,7 @@ Public Class CommandBBS
 
         ' All schedule runs share this one block name, so there is one block definition per
         ' drawing.
-        Dim blockname As String = "AutoRebar_BBS"
+        Dim blockname As String = Constants.BBS_BTR_Name
 
         ' The definition must exist before the reference check and ClearBTR below.
         Utility.AddBTR(db, blockname)

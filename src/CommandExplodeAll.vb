@@ -82,9 +82,9 @@ Public Class CommandExplodeAll
             Dim space As BlockTableRecord = bt(spaceName).GetObject(OpenMode.ForWrite)
 
             ' Read AutoRebar_BBS block definition.
-            If bt.Has("AutoRebar_BBS") Then
+            If bt.Has(Constants.BBS_BTR_Name) Then
 
-                Dim bbsBlock As BlockTableRecord = bt("AutoRebar_BBS").GetObject(OpenMode.ForRead)
+                Dim bbsBlock As BlockTableRecord = bt(Constants.BBS_BTR_Name).GetObject(OpenMode.ForRead)
                 ' Without the symbol block definition there are no references to explode.
                 Dim bbsIds As ObjectIdCollection = bbsBlock.GetBlockReferenceIds(False, False)
 

@@ -13,12 +13,13 @@ Public Class Constants
     Public Const OptionsFileName As String = "Options2"
 
     ''' <summary>
-    ''' 1.1 %
+    ''' Bends at 1.1 times the standard bending radius or wider get the radius, angle and length
+    ''' label.
     ''' </summary>
     Public Const toleranceRAL As Double = 1.1
 
     ''' <summary>
-    ''' 1 grad
+    ''' 1°
     ''' </summary>
     Public Const tolerance_rad As Double = 1 * Math.PI / 180
     Public Const fontWidthFactor As Double = 0.75

@@ -293,13 +293,13 @@ Partial Public Class EditorAutoRebar
                     ' The checks run in this order, so a Line carrying both mark and call xdata is
                     ' reported as "AReb.Mark".
                     If TypeOf ent Is Polyline AndAlso XdataRebar.ContainsRebarXData(ent) Then
-                        arEntRes.RegAppName = "AReb.Rebar"
+                        arEntRes.RegAppName = XdataAutoRebar.XdataAppNameRebar
                         Return arEntRes
                     ElseIf TypeOf ent Is Line AndAlso XdataMark.ContainsMarkXData(ent) Then
-                        arEntRes.RegAppName = "AReb.Mark"
+                        arEntRes.RegAppName = XdataAutoRebar.XdataAppNameMark
                         Return arEntRes
                     ElseIf TypeOf ent Is Line AndAlso XdataCall.ContainsCallXData(ent) Then
-                        arEntRes.RegAppName = "AReb.Call"
+                        arEntRes.RegAppName = XdataAutoRebar.XdataAppNameCall
                         Return arEntRes
                     End If
                     acTrans.Commit()
@@ -501,12 +501,12 @@ Partial Public Class EditorAutoRebar
     Public Shared Function SelectAllMarks(ByVal doc As Document) As PromptSelectionResult
         ' "LINE" and "LWPOLYLINE" are the DXF names matching the Line and Polyline classes used by
         ' the single-entity prompts.
-        Dim re As PromptSelectionResult = SelectAllAutorebarEntities(doc, "LINE", "AReb.Mark")
+        Dim re As PromptSelectionResult = SelectAllAutorebarEntities(doc, "LINE", XdataAutoRebar.XdataAppNameMark)
         Return re
     End Function
 
     Public Shared Function SelectAllRebars(ByVal doc As Document) As PromptSelectionResult
-        Dim res As PromptSelectionResult = SelectAllAutorebarEntities(doc, "LWPOLYLINE", "AReb.Rebar")
+        Dim res As PromptSelectionResult = SelectAllAutorebarEntities(doc, "LWPOLYLINE", XdataAutoRebar.XdataAppNameRebar)
         Return res
     End Function
 

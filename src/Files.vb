@@ -6,7 +6,7 @@ Public Class Files
     ''' All three routines below use this path.
     ''' </summary>
     Public Shared Function OptionsFullPathFileName() As String
-        OptionsFullPathFileName = My.Application.Info.DirectoryPath & "\Options2"
+        OptionsFullPathFileName = My.Application.Info.DirectoryPath & "\" & Constants.OptionsFileName
     End Function
 
     ''' <summary>
@@ -21,8 +21,8 @@ Public Class Files
 
         ' CreateNew throws if the file already exists, which the check above avoids.
         Dim nStream As New System.IO.FileStream(OptionsFullPathFileName, IO.FileMode.CreateNew)
-        ' Field sizes follow the written types: Integer literals take 4 bytes, the CType(...,
-        ' Byte) digit counts 1 byte, Double 8 bytes and Boolean 1 byte. Strings take a length
+        ' Field sizes follow the written types: Integer values take 4 bytes, the Byte digit
+        ' counts 1 byte, Double 8 bytes and Boolean 1 byte. Strings take a length
         ' prefix plus the text. Options.Defaults.Scale must be a Double because the reader takes
         ' it with ReadDouble.
         Dim nWriter As New System.IO.BinaryWriter(nStream)
@@ -38,24 +38,24 @@ Public Class Files
         nWriter.Write(0)        ' mass unit
 
         ' Digits
-        nWriter.Write(CType(0, Byte))        ' local dimensions.
-        nWriter.Write(CType(0, Byte))        ' rebar diameter.
-        nWriter.Write(CType(0, Byte))        ' total length of bars.
-        nWriter.Write(CType(0, Byte))        ' spacing.
-        nWriter.Write(CType(2, Byte))        ' extension.
-        nWriter.Write(CType(2, Byte))        ' single rebar mass.
+        nWriter.Write(Options.Defaults.Digits.LocalDimensionDigits)        ' local dimensions.
+        nWriter.Write(Options.Defaults.Digits.RebarDiameterDigits)        ' rebar diameter.
+        nWriter.Write(Options.Defaults.Digits.RebarTotalLengthDigits)        ' total length of bars.
+        nWriter.Write(Options.Defaults.Digits.SpacingDigits)        ' spacing.
+        nWriter.Write(Options.Defaults.Digits.ExtensionDigits)        ' extension.
+        nWriter.Write(Options.Defaults.Digits.SingleRebarMassDigits)        ' single rebar mass.
 
         ' Scale
         nWriter.Write(Options.Defaults.Scale)
 
         ' Font
-        nWriter.Write("ISOCPEUR")
-        nWriter.Write(False)
-        nWriter.Write(False)
+        nWriter.Write(Options.Defaults.Font.TypeFace)
+        nWriter.Write(Options.Defaults.Font.Bold)
+        nWriter.Write(Options.Defaults.Font.Italic)
 
         ' Rebar
-        nWriter.Write(True)         ' Include local dimensions.
-        nWriter.Write(True)         ' Is overruling
+        nWriter.Write(Options.Defaults.Rebar.IncludeLocalDimensions)         ' Include local dimensions.
+        nWriter.Write(Options.Defaults.Rebar.IsOverruling)         ' Is overruling
         nWriter.Write(3)            ' Modality
         nWriter.Write(0)            ' Stirrup hook position
         nWriter.Write(2)            ' Crosstie Hook Angle1
@@ -65,25 +65,25 @@ Public Class Files
         nWriter.Write(4)
 
         ' Dim
-        nWriter.Write(2.0#)         ' TextHeightPlotted
-        nWriter.Write(0.3)          ' UnitarOffset
-        nWriter.Write(False)        ' Hide45
-        nWriter.Write(True)         ' Hide90
-        nWriter.Write(True)         ' Hide135
+        nWriter.Write(Options.Defaults.LocalDimension.TextHeight_pa)         ' TextHeightPlotted
+        nWriter.Write(Options.Defaults.LocalDimension.UnitarOffset)          ' UnitarOffset
+        nWriter.Write(Options.Defaults.LocalDimension.Hide45)        ' Hide45
+        nWriter.Write(Options.Defaults.LocalDimension.Hide90)         ' Hide90
+        nWriter.Write(Options.Defaults.LocalDimension.Hide135)         ' Hide135
 
         ' Mark
-        nWriter.Write(3.0#)         ' TextHeightPLotted
-        nWriter.Write(1)            ' Starting mark
-        nWriter.Write(True)         ' Display N
-        nWriter.Write(True)         ' Display L
-        nWriter.Write(True)         ' Display E
+        nWriter.Write(Options.Defaults.Mark.TextHeigth_pa)         ' TextHeightPLotted
+        nWriter.Write(Options.Defaults.Mark.StartingMark)            ' Starting mark
+        nWriter.Write(Options.Defaults.Mark.DisplayN)         ' Display N
+        nWriter.Write(Options.Defaults.Mark.DisplayL)         ' Display L
+        nWriter.Write(Options.Defaults.Mark.DisplayE)         ' Display E
 
         ' Call
-        nWriter.Write(True)         ' Display D
-        nWriter.Write(False)        ' Display N
-        nWriter.Write(False)        ' Display L
-        nWriter.Write(False)        ' Display E
-        nWriter.Write(False)        ' Display notes
+        nWriter.Write(Options.Defaults.MarkCall.DisplayD)         ' Display D
+        nWriter.Write(Options.Defaults.MarkCall.DisplayN)        ' Display N
+        nWriter.Write(Options.Defaults.MarkCall.DisplayL)        ' Display L
+        nWriter.Write(Options.Defaults.MarkCall.DisplayE)        ' Display E
+        nWriter.Write(Options.Defaults.MarkCall.DisplayNotes)        ' Display notes
 
         nWriter.Close()
         nStream.Close()

@@ -243,18 +243,18 @@ Public Class FormOptions
         ComboBoxExtensionUnits.SelectedItem = UnitsValue.Meters.ToString
         ComboBoxUnitsOfMass.SelectedItem = UnitsOfMass.Kilograms.ToString
 
-        ComboBoxRebarLocalDimensionDigits.SelectedIndex = 0
-        ComboBoxRebarDiameterDigits.SelectedIndex = 0
-        ComboBoxRebarTotalLengthDigits.SelectedIndex = 0
-        ComboBoxSpacingDigits.SelectedIndex = 0
-        ' Index 2 is "0.00", which means two decimal places.
-        ComboBoxExtensionDigits.SelectedIndex = 2
-        ComboBoxSingleRebarMassDigits.SelectedIndex = 2
+        ' The index is the number of decimal places: index 2 is "0.00".
+        ComboBoxRebarLocalDimensionDigits.SelectedIndex = Options.Defaults.Digits.LocalDimensionDigits
+        ComboBoxRebarDiameterDigits.SelectedIndex = Options.Defaults.Digits.RebarDiameterDigits
+        ComboBoxRebarTotalLengthDigits.SelectedIndex = Options.Defaults.Digits.RebarTotalLengthDigits
+        ComboBoxSpacingDigits.SelectedIndex = Options.Defaults.Digits.SpacingDigits
+        ComboBoxExtensionDigits.SelectedIndex = Options.Defaults.Digits.ExtensionDigits
+        ComboBoxSingleRebarMassDigits.SelectedIndex = Options.Defaults.Digits.SingleRebarMassDigits
 
         ' The default typeface is only stored in the field. Nothing on the Font tab displays it.
-        mFontTypeFace = "ISOCPEUR"
-        mFontBold = False
-        mfontItalic = False
+        mFontTypeFace = Options.Defaults.Font.TypeFace
+        mFontBold = Options.Defaults.Font.Bold
+        mfontItalic = Options.Defaults.Font.Italic
 
         Select Case Options.Defaults.Scale
             Case 5
@@ -282,8 +282,7 @@ Public Class FormOptions
                 TextBoxCustomScale.Text = Options.Defaults.Scale.ToString
         End Select
 
-        ' The selector is the fixed value DoubleLine, so this block always selects "Double line".
-        Select Case Rebar.Modality.DoubleLine
+        Select Case Options.Defaults.Rebar.Modality
             Case Rebar.Modality.Thin
                 ComboBoxModality.SelectedItem = "Thin"
             Case Rebar.Modality.Thick
@@ -291,18 +290,18 @@ Public Class FormOptions
             Case Rebar.Modality.DoubleLine
                 ComboBoxModality.SelectedItem = "Double line"
         End Select
-        ' Index 4 is "external +" in the designer's item list.
-        ComboBoxCrossHairs.SelectedIndex = 4
+        ' The enum value is the index in the designer's item list: 4 is "external +".
+        ComboBoxCrossHairs.SelectedIndex = Options.Defaults.SecBars.CrossHairs
 
-        CheckBoxLocalDimension.Checked = True
+        CheckBoxLocalDimension.Checked = Options.Defaults.Rebar.IncludeLocalDimensions
         ' ToString uses the current culture, which is the same culture IsNumeric uses in
-        ' AllDataAreValid. (2.0).ToString gives "2".
-        TextBoxDimensionsPaperTextHeight.Text = (2.0).ToString
-        TextBoxUnitarOffset.Text = (0.3).ToString
-        CheckBoxHide45.Checked = False
-        CheckBoxHide90.Checked = True
-        CheckBoxHide135.Checked = True
-        CheckBoxIncludeThickness.Checked = False
+        ' AllDataAreValid. A height of 2.0 gives "2".
+        TextBoxDimensionsPaperTextHeight.Text = Options.Defaults.LocalDimension.TextHeight_pa.ToString
+        TextBoxUnitarOffset.Text = Options.Defaults.LocalDimension.UnitarOffset.ToString
+        CheckBoxHide45.Checked = Options.Defaults.LocalDimension.Hide45
+        CheckBoxHide90.Checked = Options.Defaults.LocalDimension.Hide90
+        CheckBoxHide135.Checked = Options.Defaults.LocalDimension.Hide135
+        CheckBoxIncludeThickness.Checked = Options.Defaults.LocalDimension.IncludeThickness
 
         ' Enum values are used directly as indexes, so they must match the order of items in each
         ' list.
@@ -310,18 +309,18 @@ Public Class FormOptions
         ComboBoxCrosstieHookAngle1.SelectedIndex = Crosstie.HookAngle.deg135
         ComboBoxCrosstieHookAngle2.SelectedIndex = Crosstie.HookAngle.deg135
 
-        TextBoxMarkPaperTextHeight.Text = (3.0).ToString
-        TextBoxStartingMark.Text = (1).ToString
+        TextBoxMarkPaperTextHeight.Text = Options.Defaults.Mark.TextHeigth_pa.ToString
+        TextBoxStartingMark.Text = Options.Defaults.Mark.StartingMark.ToString
 
-        CheckBoxDisplayN.Checked = True
-        CheckBoxDisplayL.Checked = True
-        CheckBoxDisplayE.Checked = True
+        CheckBoxDisplayN.Checked = Options.Defaults.Mark.DisplayN
+        CheckBoxDisplayL.Checked = Options.Defaults.Mark.DisplayL
+        CheckBoxDisplayE.Checked = Options.Defaults.Mark.DisplayE
 
-        CheckBoxDisplayDforCalls.Checked = True
-        CheckBoxDisplayNforCalls.Checked = False
-        CheckBoxDisplayLforCalls.Checked = False
-        CheckBoxDisplayEforCalls.Checked = False
-        CheckBoxDisplayNotesForCalls.Checked = False
+        CheckBoxDisplayDforCalls.Checked = Options.Defaults.MarkCall.DisplayD
+        CheckBoxDisplayNforCalls.Checked = Options.Defaults.MarkCall.DisplayN
+        CheckBoxDisplayLforCalls.Checked = Options.Defaults.MarkCall.DisplayL
+        CheckBoxDisplayEforCalls.Checked = Options.Defaults.MarkCall.DisplayE
+        CheckBoxDisplayNotesForCalls.Checked = Options.Defaults.MarkCall.DisplayNotes
 
 
         CheckButtonOk()

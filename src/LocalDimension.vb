@@ -644,7 +644,7 @@ Public Class LocalDimension
 
         ' The width estimate is 0.75 text heights per character, scaled by WidthFactor.
         ' Example: "1250" at height 2.5 and width factor 1 gives 0.75 × 4 × 2.5 = 7.5.
-        Dim lunghezzaTesto As Double = 0.75 * (mText.TextString.Count) * mText.WidthFactor * mTextHeight_ud
+        Dim lunghezzaTesto As Double = Constants.fontWidthFactor * (mText.TextString.Count) * mText.WidthFactor * mTextHeight_ud
 
         ' The label's distance from the centre line is half the bar thickness plus
         ' UnitarOffset text heights. Example: diameter 16, not Thin, UnitarOffset 0.5, height
@@ -766,7 +766,7 @@ Public Class LocalDimension
 
         Dim al As Integer = mText.TextString.Length
 
-        Dim lunghezzaTesto As Double = mText.TextString.Length * 0.75 * mText.Height
+        Dim lunghezzaTesto As Double = mText.TextString.Length * Constants.fontWidthFactor * mText.Height
         Dim point As Point3d = puntoMedio
 
         Select Case SideAB
@@ -1010,25 +1010,25 @@ Public Class LocalDimensionList
                 ' Bends at 1.1 times the standard bending radius or wider get the full radius,
                 ' angle and length label; tighter bends show only the angle. Example: a
                 ' standard radius of 64 sets the threshold at 70.4.
-                If c.Arco3d.Radius >= 1.1 * Options.Current.Rebar.BendingRadius_ud(mRebar.Diameter_ud) Then
+                If c.Arco3d.Radius >= Constants.toleranceRAL * Options.Current.Rebar.BendingRadius_ud(mRebar.Diameter_ud) Then
                     vm = LocalDimension.ViewModality.LengthAngleRadius
                 Else
                     Dim a1 As Double = Math.Abs(c.AngoloDiDeviazioneConSegno)
                     ' 45°, 90° and 135° bends match within 1° and can be hidden through
                     ' HideData; other angles always show.
-                    If AreEquals(a1, PI / 4, PI / 180) Then
+                    If AreEquals(a1, PI / 4, Constants.tolerance_rad) Then
                         If Hide.Hide45 Then
                             vm = LocalDimension.ViewModality.Hide
                         Else
                             vm = LocalDimension.ViewModality.AngleOnly
                         End If
-                    ElseIf AreEquals(a1, PI / 2, PI / 180) Then
+                    ElseIf AreEquals(a1, PI / 2, Constants.tolerance_rad) Then
                         If Hide.Hide90 Then
                             vm = LocalDimension.ViewModality.Hide
                         Else
                             vm = LocalDimension.ViewModality.AngleOnly
                         End If
-                    ElseIf AreEquals(a1, 3 * PI / 4, PI / 180) Then
+                    ElseIf AreEquals(a1, 3 * PI / 4, Constants.tolerance_rad) Then
                         If Hide.Hide135 Then
                             vm = LocalDimension.ViewModality.Hide
                         Else

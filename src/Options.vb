@@ -80,9 +80,9 @@ Public Class Options
     Private Shared mDisplayE As Boolean
 
     Private Shared mCallDisplayD As Boolean
-    Private Shared mCallDisplayN As Boolean 'bar referredness
+    Private Shared mCallDisplayN As Boolean 'number of bars
     Private Shared mCallDisplayL As Boolean 'length of bar when compoosed
-    Private Shared mCallDisplayE As Boolean 'number of preceeding equal bars
+    Private Shared mCallDisplayE As Boolean 'extension
     Private Shared mCallDisplayNotes As Boolean 'notes
 
     Private Shared mCrossHair As CrossHairsEnum
@@ -559,28 +559,28 @@ Public Class Options
     Public Class BendingSchedule
       Public Shared ReadOnly Property TableTextHeigh_pa() As Double
         Get
-          Return 3.0
+          Return Options.Defaults.BendingSchedule.TableTextHeigh_pa
         End Get
       End Property
 
       Public Shared ReadOnly Property LocalDimensionTextHeigh_pa() As Double
         Get
-          Return 1.5
+          Return Options.Defaults.BendingSchedule.LocalDimensionTextHeigh_pa
         End Get
       End Property
       Public Shared ReadOnly Property Gap_pa() As Double
         Get
-          Return 2.0
+          Return Options.Defaults.BendingSchedule.Gap_pa
         End Get
       End Property
       Public Shared ReadOnly Property MiniatureCellHeigth_pa() As Double
         Get
-          Return 25.0
+          Return Options.Defaults.BendingSchedule.mMiniatureCellHeigth_pa
         End Get
       End Property
       Public Shared ReadOnly Property MiniatureCellWidth_pa() As Double
         Get
-          Return 50.0
+          Return Options.Defaults.BendingSchedule.mMiniatureCellWidth_pa
         End Get
       End Property
 
@@ -667,17 +667,17 @@ Public Class Options
       End Property
       Public Shared ReadOnly Property WidthFactor() As Double
         Get
-          Return 2.0
+          Return Options.Defaults.SecBars.widthFactor
         End Get
       End Property
       Public Shared ReadOnly Property HeigthFactor() As Double
         Get
-          Return 3.0
+          Return Options.Defaults.SecBars.heightFactor
         End Get
       End Property
       Public Shared ReadOnly Property CrossFactor() As Double
         Get
-          Return 2.0
+          Return Options.Defaults.SecBars.crossFactor
         End Get
       End Property
     End Class ' Current.SecBars
@@ -766,7 +766,7 @@ Public Class Options
       Public Const DisplayD As Boolean = True 'diameter
       Public Const DisplayL As Boolean = False 'length of bar when composed
       Public Const DisplayN As Boolean = False 'bar
-      Public Const DisplayE As Boolean = False 'number of preceeding equal bars
+      Public Const DisplayE As Boolean = False 'extension
       Public Const DisplayNotes As Boolean = False 'notes
     End Class
 

@@ -152,7 +152,7 @@ Public Class Rebar
             ' Converts 1 kg into the configured unit of mass, so the result comes out in that
             ' unit.
             Dim myConversionFactorFromKg As Double = Units.Convert(1, UnitsOfMass.Kilograms, Options.Current.Units.UnitOfMass)
-            Return myConversionFactorFromKg * 7850 * myConversionFactorMassaVolumica ^ 3 * Volume_ud
+            Return myConversionFactorFromKg * Constants.SteelWeight_kgm3 * myConversionFactorMassaVolumica ^ 3 * Volume_ud
         End Get
     End Property
     '

@@ -468,7 +468,7 @@ Public Class Utility
 				Catch ex As System.Exception
 					' Any failure while reading the file is reported as file not found, and the
 					' method returns ObjectId.Null.
-					MsgBox("File " & sourceFileNameIn & " non trovato", MsgBoxStyle.OkOnly, "AutoRebar")
+					MsgBox("File " & sourceFileNameIn & " non trovato", MsgBoxStyle.OkOnly, Constants.AppName)
 					Return Nothing
 				End Try
 				' The source model space becomes a new block definition named newBlockNameIn. The
@@ -978,7 +978,7 @@ Public Class Utility
 		' On a half circle the chord midpoint is the center, so the center-to-midpoint line cannot
 		' be built. Within PI / 1000 of a half turn, the line through the center perpendicular to
 		' the chord is used instead.
-		If Math.Abs(Math.Abs(arco.StartAngle - arco.EndAngle) - Math.PI) < (Math.PI / 1000) Then
+		If Math.Abs(Math.Abs(arco.StartAngle - arco.EndAngle) - Math.PI) < Constants.AngleTolerance Then
 			Dim vectorDirection As Vector3d = corda.StartPoint.GetVectorTo(corda.EndPoint)
 			Dim Vp As Vector3d = vectorDirection.GetPerpendicularVector
 			Dim lineaPerpendicolare As New Line3d(arco.Center, Vp)
