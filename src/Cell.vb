@@ -124,7 +124,6 @@ Public Class MarkCell
         MyBase.New(box)
         ' If the mark symbol is not valid, mIsValid stays False and DBObjects stays empty.
         If box.IsValid Then
-            Dim text As String = MarkNumber.ToString
             Dim MyTxtHeigth As Double = Options.Current.BendingSchedule.TableTextHeigh_ud(Options.Current.ScaleForBendingSchedule)
             Dim MyMark As New MarkSymbol(db, MarkNumber.ToString, MyTxtHeigth, box.Center, box.Angle_rad)
             If MyMark.IsValid <> 0.0 Then

@@ -51,8 +51,7 @@ Public Class CenterLine
         ' The new end lies along the normalized final tangent: end (10,0,0), tangent (2,0,0) and
         ' length 5 give (15,0,0).
         PuntoFin = PuntoIniz + Lunghezza * VersoreChiudente
-        Dim MyStraightSection As New StraightSection(PuntoIniz, PuntoFin)  '             creo il tratto
-        List.Add(MyStraightSection)
+        List.Add(New StraightSection(PuntoIniz, PuntoFin))  '             creo il tratto
         Return True
     End Function
     ''' <summary>
@@ -73,8 +72,7 @@ Public Class CenterLine
             PuntoIniz = .PointFinal
             TangenteInizCurva = .TangenteFinal
         End With
-        Dim MyCurvedSection As New CurvedSection(PuntoIniz, TangenteInizCurva, Raggio, angolo)  '             creo il tratto
-        List.Add(MyCurvedSection)
+        List.Add(New CurvedSection(PuntoIniz, TangenteInizCurva, Raggio, angolo))  '             creo il tratto
         Return True
     End Function
 
@@ -90,8 +88,7 @@ Public Class CenterLine
         PuntoPassaggio = datiTrattoCurvoContinuo.point
         ' A pass point in line with the last section is rejected and nothing is appended.
         If IsInLineaColTratto(TrattoInizCurva, PuntoPassaggio) Then Return False
-        Dim MyCurvedSection As New CurvedSection(PuntoIniz, TangenteInizCurva, PuntoPassaggio)
-        List.Add(MyCurvedSection)
+        List.Add(New CurvedSection(PuntoIniz, TangenteInizCurva, PuntoPassaggio))
         Return True
     End Function
     ''' <summary>
@@ -103,14 +100,12 @@ Public Class CenterLine
     Public Function AppendiTratto(datiTrattoDrittoDiscontinuo As AppendedDiscontinuousStraightSectionData) As Boolean
         Dim PuntoIniz As Point3d                            'il punto iniziale e quello finale
         Dim PuntoFin As Point3d
-        Dim TrattoInizale As Section = TrattoFinal
-        PuntoIniz = TrattoInizale.PointFinal
+        PuntoIniz = TrattoFinal.PointFinal
         PuntoFin = datiTrattoDrittoDiscontinuo.Point
         ' A point equal to the current end within the default tolerance of IsEqualTo is rejected;
         ' 0 converts to False.
         If PuntoFin.IsEqualTo(PuntoIniz) Then Return 0                  'se coincidono non appende
-        Dim MyStraightSection As New StraightSection(PuntoIniz, PuntoFin)
-        List.Add(MyStraightSection)
+        List.Add(New StraightSection(PuntoIniz, PuntoFin))
         Return True
     End Function
     ''' <summary>
@@ -123,13 +118,11 @@ Public Class CenterLine
         Dim PuntoIniz As Point3d                                '         il punto iniziale
         Dim PuntoInt As Point3d                                 '         il punto intermedio
         Dim PuntoFin As Point3d                                 '         il punto finale per costruire il tratto curvo
-        Dim TrattoInizale As Section = TrattoFinal
-        PuntoIniz = TrattoInizale.PointFinal
+        PuntoIniz = TrattoFinal.PointFinal
         PuntoInt = datiTrattoCurvoDiscontinuo.Point1
         PuntoFin = datiTrattoCurvoDiscontinuo.Point2
         If Sono3PuntiAllineati(PuntoIniz, PuntoInt, PuntoFin) Then Return False 'se i punti sono allineati non appende
-        Dim MyCurvedSection As New CurvedSection(PuntoIniz, PuntoInt, PuntoFin) '         creo il tratto
-        List.Add(MyCurvedSection)
+        List.Add(New CurvedSection(PuntoIniz, PuntoInt, PuntoFin)) '         creo il tratto
         Return True
     End Function
 #End Region
@@ -165,14 +158,12 @@ Public Class CenterLine
     End Sub
     Public ReadOnly Property VerticeInitial As Point3d
         Get
-            Dim MySectionInit As Section = Me(0)
-            Return MySectionInit.PointInitial
+            Return Me(0).PointInitial
         End Get
     End Property
     Public ReadOnly Property VerticeFinal As Point3d
         Get
-            Dim MySectionFinal As Section = Me(Count - 1)
-            Return MySectionFinal.PointFinal
+            Return Me(Count - 1).PointFinal
         End Get
     End Property
     Public ReadOnly Property TrattoInitial As Section

@@ -23,7 +23,7 @@ Public Class CommandAREdit
                         If XdataRebar.ContainsRebarXData(DirectCast(ent, Polyline)) Then
                             isAutoRebarObject = True
                             myRegAppName = XdataAutoRebar.XdataAppNameRebar
-                            myEntityId = DirectCast(ent, DBObject).Id
+                            myEntityId = ent.Id
                         End If
 
                     ElseIf TypeOf ent Is Line Then
@@ -33,21 +33,21 @@ Public Class CommandAREdit
                         If XdataMark.ContainsMarkXData(DirectCast(ent, Line)) Then
                             isAutoRebarObject = True
                             myRegAppName = XdataAutoRebar.XdataAppNameMark
-                            myEntityId = DirectCast(ent, DBObject).Id
+                            myEntityId = ent.Id
                         ElseIf XdataCall.ContainsCallXData(DirectCast(ent, Line)) Then
                             isAutoRebarObject = True
                             myRegAppName = XdataAutoRebar.XdataAppNameCall
-                            myEntityId = DirectCast(ent, DBObject).Id
+                            myEntityId = ent.Id
                         ElseIf XdataSecBars.ContainsSecBarsXData(DirectCast(ent, Line)) Then
                             isAutoRebarObject = True
                             myRegAppName = XdataAutoRebar.XdataAppNameSecBars
-                            myEntityId = DirectCast(ent, DBObject).Id
+                            myEntityId = ent.Id
                         End If
                     ElseIf TypeOf ent Is DBPoint Then
                         If XdataSecBar.ContainsSecBarXData(DirectCast(ent, DBPoint)) Then
                             isAutoRebarObject = True
                             myRegAppName = XdataAutoRebar.XdataAppNameSecBar
-                            myEntityId = DirectCast(ent, DBObject).Id
+                            myEntityId = ent.Id
                         End If
                     End If
                     ' Nothing is modified here, so the commit only closes the read transaction.

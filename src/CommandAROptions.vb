@@ -18,10 +18,9 @@ Public Class CommandAROptions
         Dim aroptionsform As FormOptions = New FormOptions()
         ' ShowModalDialog parents the form to the host window, so the drawing cannot be edited
         ' until the dialog closes.
-        Dim myDialogResult As System.Windows.Forms.DialogResult = Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(aroptionsform)
         ' Any result other than OK throws away every edit made in the dialog. Nothing in
         ' Options.Current changes and nothing is written to file.
-        If myDialogResult <> System.Windows.Forms.DialogResult.OK Then
+        If Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(aroptionsform) <> System.Windows.Forms.DialogResult.OK Then
             ' Only the active tab is remembered on cancel, so the dialog can reopen on the
             ' page the user left.
             FormOptions.lastSelectedTabPageName = aroptionsform.TabControl1.SelectedTab.Name

@@ -75,8 +75,7 @@ Public Class CommandBBS
             Return GetListFromDictionary(dic)
         End If
         Using tr As Transaction = doc.TransactionManager.StartTransaction
-            Dim ss As SelectionSet = psr.Value
-            For Each myObjectId In ss.GetObjectIds
+            For Each myObjectId In psr.Value.GetObjectIds
                 ' The cast assumes SelectAllMarks returns only Line entities that carry mark
                 ' data.
                 Dim currentLine As Line = myObjectId.GetObject(OpenMode.ForRead)
@@ -130,7 +129,7 @@ Public Class CommandBBS
             ' Notes are appended only when not already contained as a substring, e.g. "top"
             ' then "bottom" gives "top; bottom". A repeated "top" is not appended again.
             If Not (toBeAdded.Notes).Contains(myMark.Notes) Then
-                toBeAdded.Notes = CStr(toBeAdded.Notes & "; " & myMark.Notes)
+                toBeAdded.Notes = toBeAdded.Notes & "; " & myMark.Notes
             End If
         End If
     End Sub

@@ -37,7 +37,6 @@ Public Class CommandCrosstie
         Dim status As PromptStatus
 
         'Diameter main rebars
-        Dim diam_ud As Double
         Dim diameterResult1 As PromptDoubleResult = EditorAutoRebar.GetDiameter_rebarUnit(Utility.RebarType.Crosstie)
         Dim diameter As Double
 
@@ -55,10 +54,9 @@ Public Class CommandCrosstie
             ' the command the same way as Return.
             GoTo ExitCommand
         End If
-        diam_ud = Options.Current.Rebar.BendingRadius_ud(diameter)
 
         'Diameter 1st hooked bar
-        Dim diameterResult2 As PromptDoubleResult = EditorAutoRebar.GeHookedtDiameter_RebarUnit(1)
+        Dim diameterResult2 As PromptDoubleResult = EditorAutoRebar.GetHookedDiameter_RebarUnit(1)
         Dim diameter1 As Double
         status = diameterResult2.Status
         If status = PromptStatus.OK Then
@@ -74,7 +72,7 @@ Public Class CommandCrosstie
         End If
 
         'Diameter 2nd hooked bar
-        Dim diameterResult3 As PromptDoubleResult = EditorAutoRebar.GeHookedtDiameter_RebarUnit(2)
+        Dim diameterResult3 As PromptDoubleResult = EditorAutoRebar.GetHookedDiameter_RebarUnit(2)
         Dim diameter2 As Double
         status = diameterResult3.Status
         If status = PromptStatus.OK Then

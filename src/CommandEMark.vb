@@ -29,8 +29,7 @@ Public Class CommandEMark
         If Status = PromptStatus.OK Then
             If selectionResult.Value.Count = 1 Then
                 Using trx = doc.TransactionManager.StartTransaction
-                    Dim id As ObjectId = selectionResult.Value(0).ObjectId
-                    Dim obj As Entity = id.GetObject(OpenMode.ForRead)
+                    Dim obj As Entity = selectionResult.Value(0).ObjectId.GetObject(OpenMode.ForRead)
                     If TypeOf obj Is Line Then
                         If XdataMark.ContainsMarkXData(obj) Then
                             selected = True
@@ -100,14 +99,9 @@ Public Class CommandEMark
 
         ' A variable mark refers to two rebars, so both stored handles are needed.
         If mk.IsVariable Then
-            ' Handles are stored as hexadecimal text, for example "1A3" parses to 419; an
-            ' empty or non-hex value throws FormatException.
-            Dim firstHandle As Handle = New Handle(Long.Parse(mk.RebarHandle1.ToString, System.Globalization.NumberStyles.HexNumber))
-            Dim secondHandle As Handle = New Handle(Long.Parse(mk.RebarHandle2.ToString, System.Globalization.NumberStyles.HexNumber))
-            newMark = New Mark(doc.Database, mk.MarkNumber, grouping, firstHandle, secondHandle, mk.Description, startPoint, endPoint, mk.Scale, isOverruling)
+            newMark = New Mark(doc.Database, mk.MarkNumber, grouping, mk.RebarHandle1, mk.RebarHandle2, mk.Description, startPoint, endPoint, mk.Scale, isOverruling)
         Else
-            Dim handle As Handle = New Handle(Long.Parse(mk.RebarHandle1.ToString, System.Globalization.NumberStyles.HexNumber))
-            newMark = New Mark(doc.Database, mk.MarkNumber, grouping, handle, mk.Description, startPoint, endPoint, mk.Scale, isOverruling)
+            newMark = New Mark(doc.Database, mk.MarkNumber, grouping, mk.RebarHandle1, mk.Description, startPoint, endPoint, mk.Scale, isOverruling)
         End If
         newMark.DrawMe()
 

@@ -42,8 +42,7 @@ Public Class CommandMark
         If Status = PromptStatus.OK Then
             If selectionResult.Value.Count = 1 Then
                 Using trx = doc.TransactionManager.StartTransaction
-                    Dim id As ObjectId = selectionResult.Value(0).ObjectId
-                    Dim obj As Entity = id.GetObject(OpenMode.ForRead)
+                    Dim obj As Entity = selectionResult.Value(0).ObjectId.GetObject(OpenMode.ForRead)
                     If TypeOf obj Is Polyline Then
                         If XdataRebar.ContainsRebarXData(obj) Then
                             selected = True

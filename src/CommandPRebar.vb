@@ -40,8 +40,7 @@ Public Class CommandPRebar
         If selectionResult.Status = PromptStatus.OK Then
             If selectionResult.Value.Count = 1 Then
                 Using trx = doc.TransactionManager.StartTransaction
-                    Dim id As ObjectId = selectionResult.Value(0).ObjectId
-                    Dim obj As Entity = id.GetObject(OpenMode.ForRead)
+                    Dim obj As Entity = selectionResult.Value(0).ObjectId.GetObject(OpenMode.ForRead)
                     ' A preselected polyline that already carries rebar XData is not converted
                     ' again; the command falls through to the pick prompt.
                     If TypeOf obj Is Polyline Then

@@ -73,8 +73,7 @@ Partial Public Class EditorAutoRebar
         Dim po As New PromptPointOptions(vbCrLf & "Specify start point")
         ' Enter returns PromptStatus.None, so the caller can stop before any vertex exists.
         po.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(po)
-        Return res
+        Return ed.GetPoint(po)
     End Function
 
     Public Shared Function GetVertice2(ByVal basePoint As Point3d) As PromptPointResult
@@ -87,8 +86,7 @@ Partial Public Class EditorAutoRebar
         po2.UseBasePoint = True
         po2.BasePoint = basePoint
         po2.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(po2)
-        Return res
+        Return ed.GetPoint(po2)
     End Function
 
     ''' <summary>
@@ -106,8 +104,7 @@ Partial Public Class EditorAutoRebar
         ' Enter returns PromptStatus.None, which lets the caller end the arc after its second
         ' point.
         calandraturaPo2.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(calandraturaPo2)
-        Return res
+        Return ed.GetPoint(calandraturaPo2)
     End Function
 
     ''' <summary>
@@ -124,8 +121,7 @@ Partial Public Class EditorAutoRebar
         ' Enter is not accepted here, so an arc cannot be left with two points. The user must pick
         ' the end point, a keyword, or cancel.
         calandraturaPo3.AllowNone = False
-        Dim res As PromptPointResult = ed.GetPoint(calandraturaPo3)
-        Return res
+        Return ed.GetPoint(calandraturaPo3)
     End Function
 
     ''' <summary>
@@ -142,8 +138,7 @@ Partial Public Class EditorAutoRebar
         po.UseBasePoint = True
         po.BasePoint = basePoint
         po.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(po)
-        Return res
+        Return ed.GetPoint(po)
     End Function
 
     ''' <summary>
@@ -163,8 +158,7 @@ Partial Public Class EditorAutoRebar
         po.AllowNone = True
         po.UseDashedLine = True
 
-        Dim res As PromptPointResult = ed.GetPoint(po)
-        Return res
+        Return ed.GetPoint(po)
     End Function
 
     Public Shared Function GetPiega() As PromptDoubleResult
@@ -179,8 +173,7 @@ Partial Public Class EditorAutoRebar
         piegaPrompt.Keywords.Add("Undo")
         piegaPrompt.AllowNone = False
 
-        Dim res As PromptDoubleResult = ed.GetDouble(piegaPrompt)
-        Return res
+        Return ed.GetDouble(piegaPrompt)
     End Function
 
     ''' <summary>
@@ -195,8 +188,7 @@ Partial Public Class EditorAutoRebar
         ' Enter is refused, so the result is one of the three keywords or a cancel.
         gancioPrompt.AllowNone = False
 
-        Dim res As PromptResult = ed.GetKeywords(gancioPrompt)
-        Return res
+        Return ed.GetKeywords(gancioPrompt)
     End Function
 
     ''' <summary>
@@ -270,8 +262,7 @@ Partial Public Class EditorAutoRebar
         po.UseBasePoint = True
         po.BasePoint = basePoint
         po.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(po)
-        Return res
+        Return ed.GetPoint(po)
     End Function
 
     ''' <summary>
@@ -339,8 +330,7 @@ Partial Public Class EditorAutoRebar
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim pto As New PromptPointOptions(vbCrLf & "Specify concrete corner")
         pto.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(pto)
-        Return res
+        Return ed.GetPoint(pto)
     End Function
 
     Public Shared Function GetConcreteCorner2(ByVal basePoint As Point3d) As PromptPointResult
@@ -349,8 +339,7 @@ Partial Public Class EditorAutoRebar
         pto2.UseBasePoint = True
         pto2.BasePoint = basePoint
         pto2.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(pto2)
-        Return res
+        Return ed.GetPoint(pto2)
     End Function
 #End Region 'Concrete
 
@@ -358,7 +347,7 @@ Partial Public Class EditorAutoRebar
     ''' The index selects which remembered hooked diameter is used as the default and which one is
     ''' updated.
     ''' </summary>
-    Public Shared Function GeHookedtDiameter_RebarUnit(ByVal index As Byte) As PromptDoubleResult
+    Public Shared Function GetHookedDiameter_RebarUnit(ByVal index As Byte) As PromptDoubleResult
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim rdo As New PromptDoubleOptions(vbCr & "Specify hooked diameter " & index.ToString & " (" & Options.Current.Units.RebarDiameterUnit.ToString & ")")
         rdo.AllowZero = False
@@ -389,8 +378,7 @@ Partial Public Class EditorAutoRebar
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim centerprompt As New PromptPointOptions(vbCrLf & "Specify center of hooked bar 1")
         centerprompt.AllowNone = True
-        Dim res As PromptPointResult = ed.getpoint(centerprompt)
-        Return res
+        Return ed.getpoint(centerprompt)
     End Function
 
     Public Shared Function GetHookedBarCenter2(ByVal basepoint As Point3d) As PromptPointResult
@@ -399,8 +387,7 @@ Partial Public Class EditorAutoRebar
         centerprompt.UseBasePoint = True
         centerprompt.BasePoint = basepoint
         centerprompt.AllowNone = True
-        Dim res As PromptPointResult = ed.getpoint(centerprompt)
-        Return res
+        Return ed.getpoint(centerprompt)
     End Function
 
 
@@ -469,8 +456,7 @@ Partial Public Class EditorAutoRebar
             options.Keywords.Add("Variable")
         End If
         options.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(options)
-        Return res
+        Return ed.GetPoint(options)
     End Function
 
     Public Shared Function GetRotation(ByVal basePoint As Point3d) As PromptPointResult
@@ -480,8 +466,7 @@ Partial Public Class EditorAutoRebar
         options.UseBasePoint = True
         options.BasePoint = basePoint
         options.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(options)
-        Return res
+        Return ed.GetPoint(options)
     End Function
 
     Public Shared Function GetEndPoint(ByVal basePoint As Point3d) As PromptPointResult
@@ -491,8 +476,7 @@ Partial Public Class EditorAutoRebar
         options.UseBasePoint = True
         options.BasePoint = basePoint
         options.AllowNone = True
-        Dim res As PromptPointResult = ed.GetPoint(options)
-        Return res
+        Return ed.GetPoint(options)
     End Function
 
 
@@ -501,13 +485,11 @@ Partial Public Class EditorAutoRebar
     Public Shared Function SelectAllMarks(ByVal doc As Document) As PromptSelectionResult
         ' "LINE" and "LWPOLYLINE" are the DXF names matching the Line and Polyline classes used by
         ' the single-entity prompts.
-        Dim re As PromptSelectionResult = SelectAllAutorebarEntities(doc, "LINE", XdataAutoRebar.XdataAppNameMark)
-        Return re
+        Return SelectAllAutorebarEntities(doc, "LINE", XdataAutoRebar.XdataAppNameMark)
     End Function
 
     Public Shared Function SelectAllRebars(ByVal doc As Document) As PromptSelectionResult
-        Dim res As PromptSelectionResult = SelectAllAutorebarEntities(doc, "LWPOLYLINE", XdataAutoRebar.XdataAppNameRebar)
-        Return res
+        Return SelectAllAutorebarEntities(doc, "LWPOLYLINE", XdataAutoRebar.XdataAppNameRebar)
     End Function
 
 #Region "Utilities"
@@ -589,8 +571,7 @@ Partial Public Class EditorAutoRebar
         pso.MessageForAdding = "Select AutoRebar objects"
         ' The filter from AutoRebarSelectionFilter limits the selection, so entities it excludes
         ' are never returned in the set.
-        Dim res As PromptSelectionResult = doc.Editor.GetSelection(pso, AutoRebarSelectionFilter())
-        Return res
+        Return doc.Editor.GetSelection(pso, AutoRebarSelectionFilter())
     End Function
 
     ''' <summary>
@@ -604,8 +585,7 @@ Partial Public Class EditorAutoRebar
         ' to the caller.
         pdo.DefaultValue = Options.Current.Scale
         pdo.UseDefaultValue = True
-        Dim promptdoubleres As PromptDoubleResult = doc.Editor.GetDouble(pdo)
-        Return promptdoubleres
+        Return doc.Editor.GetDouble(pdo)
     End Function
 
     Public Shared Function GetSpacing_mm(ByVal doc As Document) As PromptDoubleResult

@@ -42,7 +42,7 @@ Public Class FormEditMark
         ' get the mode of extension
         If xdata.IsconnectedToDimension Then
             ' dimension mode
-            Me.DimensionHandle = New Autodesk.AutoCAD.DatabaseServices.Handle(Long.Parse(xdata.DimensionHandle.ToString, Globalization.NumberStyles.HexNumber))
+            Me.DimensionHandle = xdata.DimensionHandle
             RadioButtonDimension.Checked = True
             ' In dimension mode the typed extension is ignored by validation, so the box is
             ' disabled and parked at "0".

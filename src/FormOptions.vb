@@ -136,7 +136,7 @@ Public Class FormOptions
 
         ' The custom text is always filled in, even when a preset scale is checked.
         ' AllDataAreValid checks this box regardless of which radio button is selected.
-        TextBoxCustomScale.Text = LastCustomScaleTextBoxText.ToString
+        TextBoxCustomScale.Text = LastCustomScaleTextBoxText
 
         mFontTypeFace = Options.Current.Font.TypeFace
         mFontBold = Options.Current.Font.Bold

@@ -77,7 +77,6 @@ Public Class GroupingData
             ' Positions include both ends. 1000 / 200 gives d = 5, so 6 positions, and 1050 /
             ' 200 also gives 6. With n = 2, a = 1, b = 1 that makes 2 * 2 * 6 = 24 bars.
             Dim d As Integer = Int(Extension_ud / Spacing_ud)
-            Dim allowance As Double = Extension_ud / Spacing_ud - d
 
             Return n * (a + b) * (d + 1)
         End Get

@@ -614,8 +614,6 @@ Public Class LocalDimension
         End If
 
 
-        Dim point As Point3d
-        Dim pInizio As Point3d = puntoMedio
         Dim spessore_ud As Double
 
         If Modality = Rebar.Modality.Thin Then
@@ -677,8 +675,7 @@ Public Class LocalDimension
             End If
         End If
 
-        point = pInizio + offset
-        mText.Position = point
+        mText.Position = puntoMedio + offset
 
         mIsValid = True
 
@@ -764,7 +761,6 @@ Public Class LocalDimension
             spessore_ud = Diameter_ud
         End If
 
-        Dim al As Integer = mText.TextString.Length
 
         Dim lunghezzaTesto As Double = mText.TextString.Length * Constants.fontWidthFactor * mText.Height
         Dim point As Point3d = puntoMedio

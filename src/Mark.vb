@@ -617,8 +617,7 @@ Partial Public Class Mark
 
         ' returns a mark class from a mark which was stored before
         Dim xdataMark As New XdataMark
-        Dim success As Boolean = xdataMark.Read(lineWithXdata)
-        If success = False Then
+        If xdataMark.Read(lineWithXdata) = False Then
             Return Nothing
         End If
 

@@ -317,10 +317,9 @@ Public Class Miniature
 
     Private Function GetBasePoint(ByVal dbObjectCollection As DBObjectCollection) As Point3d
         Dim inputExtents As Extents3d = GetExtents(dbObjectCollection)
-        Dim basePoint As New Point3d( _
+        Return New Point3d( _
                                     inputExtents.MinPoint.X, _
                                     inputExtents.MaxPoint.Y, 0)
-        Return basePoint
     End Function
 
     ''' <summary>
@@ -354,8 +353,7 @@ Public Class Miniature
         Dim o As Point3d = targetBoundingBox.TopLeftCorner
         Dim vx As Vector3d = o.GetVectorTo(targetBoundingBox.TopRightCorner).GetNormal
         Dim vy As Vector3d = o.GetVectorTo(targetBoundingBox.BottomLeftCorner).GetNormal
-        Dim targetPoint As Point3d = o + deltaX * vx + deltaY * vy
-        Return targetPoint
+        Return o + deltaX * vx + deltaY * vy
 
     End Function
 

@@ -117,11 +117,10 @@ Public Class Rebar
     Default Public ReadOnly Property CrossSection(modelUnit As Autodesk.AutoCAD.DatabaseServices.UnitsValue, desiredUnit As Autodesk.AutoCAD.DatabaseServices.UnitsValue) As Double
         Get
             CrossSection = Nothing '---definizione certamente valida---
-            Dim conversionFactor As Double = Units.Convert(1, modelUnit, desiredUnit)
             ' The length factor is squared because this is an area. Example: 16 mm diameter
             ' gives 201.06 mm². From millimetres to centimetres the factor is 0.1, so the
             ' result is 2.0106 cm².
-            Return conversionFactor ^ 2 * Me.CrossSection_ud
+            Return Units.Convert(1, modelUnit, desiredUnit) ^ 2 * Me.CrossSection_ud
         End Get
     End Property
     '
@@ -304,8 +303,7 @@ Public Class Rebar
             AppendiVertice(myTratto, SectionPoint.Initial, myPolyline, index, thickness_ud, 0, Verso.Dritto)
             index += 1
         Next
-        Dim myTrattoFinal As Section = Me.CenterLine(Me.CenterLine.Count - 1)
-        AppendiVertice(myTrattoFinal, SectionPoint.Final, myPolyline, index, thickness_ud, 0, Verso.Dritto)
+        AppendiVertice(Me.CenterLine(Me.CenterLine.Count - 1), SectionPoint.Final, myPolyline, index, thickness_ud, 0, Verso.Dritto)
         GetThickPolyline = myPolyline 'RISPOSTA
     End Function
     ''' <summary>
@@ -324,8 +322,7 @@ Public Class Rebar
             i += 1
         Next
 
-        Dim myTrattoFinal As Section = Me.CenterLine(Me.CenterLine.Count - 1)
-        AppendiVertice(myTrattoFinal, SectionPoint.Final, myPolyline, i, 0, Me.Diameter_ud / 2, Verso.Dritto)
+        AppendiVertice(Me.CenterLine(Me.CenterLine.Count - 1), SectionPoint.Final, myPolyline, i, 0, Me.Diameter_ud / 2, Verso.Dritto)
 
         'TRATTI PARI=========================================================================================
         i += 1
@@ -952,7 +949,6 @@ Public Class Rebar
         myPenultimateSection = Me.CenterLine(Me.CenterLine.Count - 1)
         myLastSection = Me.OverruledCenterLine(Me.OverruledCenterLine.Count - 1)
         Dim myLastPoint_p As Point3d = myPenultimateSection.PointFinal
-        Dim myNextSectionLength As Double
         Dim result As Boolean = True
         Dim myLastSectionTangent As Vector3d = myPenultimateSection.TangenteFinal.GetNormal()
         Dim myNextSectionDistance As Double
@@ -978,7 +974,6 @@ Public Class Rebar
             Dim myNewTangent As Vector3d = myLastPoint_p.GetVectorTo(input_p).GetNormal()
             Dim SignedAngle As Double = SignedAngleFromVaToVb(myLastSectionTangent, myNewTangent)
             Dim myLastSectionLength As Double = myPenultimateSection.Lunghezza
-            Dim myOverruledLastSectionLength As Double = myLastSection.Lunghezza
             Dim myDistanceToInput As Double = myLastPoint_p.DistanceTo(input_p)
             Dim bulgeDistance As Double = GetBulgeDistanceForAngle(SignedAngle, myBending)
             ' The fillet must start inside the previous straight and end before the input
@@ -1063,8 +1058,7 @@ Public Class Rebar
     '
     Private Function OffsetVertice(trattoDrittoIn As StraightSection, SectionPointIn As SectionPoint, offsetSinistro As Double) As Point3d
         OffsetVertice = New Point3d() 'valore che non verra' mai utilizzato,solo per incontrare la condizione di definizione di funzione in tutti i casi
-        Dim myInitialTangent As Vector3d = trattoDrittoIn.TangenteInitial
-        Dim myInitialPerpendicualr As Vector3d = myInitialTangent.GetNormal.GetPerpendicularVector
+        Dim myInitialPerpendicualr As Vector3d = trattoDrittoIn.TangenteInitial.GetNormal.GetPerpendicularVector
         If SectionPointIn = SectionPoint.Initial Then
             Return trattoDrittoIn.PointInitial + offsetSinistro * myInitialPerpendicualr
         ElseIf SectionPointIn = SectionPoint.Final Then
@@ -1125,8 +1119,6 @@ Public Class Rebar
         Dim myScale As Double = myXdataRebar.Scale
         Dim myDirection As Vector3d = myXdataRebar.Direction
         Dim myShadeData As New HideData(myXdataRebar.Hide45, myXdataRebar.Hide90, myXdataRebar.Hide135)
-        Dim mySpecialEnd1Type As SpecialEnd.SpecialEndType = myXdataRebar.SpecialEnd1Type
-        Dim mySpecialEnd2Type As SpecialEnd.SpecialEndType = myXdataRebar.SpecialEnd2Type
         ' Always rebuilt as non-overruling, so BuildMe recomputes the fillets from the stored
         ' nodes.
         Dim myRebar As New Rebar(

@@ -15,7 +15,7 @@ Public Class RebarPropertiesOverrule
     Dim pl As Polyline = entity
     Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
     Dim currentRebar As Rebar = Rebar.GetRebar(doc.Database, pl)
-    Dim valDiameterUd, valCrossSection, valLengthUd, valLengthMu As String
+    Dim valDiameterUd, valCrossSection, valLengthMu As String
     Dim strDiameterUd, strCrossSectionUnit, strMassUnit, strLengthMu As String
     Dim strMass As String
     Dim strModality As String

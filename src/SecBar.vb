@@ -128,16 +128,6 @@ Public Class SecBar
         Dim dbpoint As New DBPoint(Me.Position)
         dbpoint.Layer = AutoRebarLayers.SecBars.Name
 
-        ' Add the NOD data:
-        ' XData for the AutoRebar applications:
-        ' this XData stores information about elementsize
-        ' and direction of the SecBar
-        Dim secbarData As New XdataSecBar()
-        With secbarData
-            .Direction = Me.Direction
-            .Diameter_ud = Me.Diameter_ud
-        End With
-
         ' *******************
         ' Fill the DBObjects
         ' *******************
@@ -306,12 +296,11 @@ Public Class SecBar
             xData.Read(pointWithXdata)
 
             ' Create the corresponding SecBar
-            Dim result As New SecBar(db, _
+            Return New SecBar(db, _
                                       pointWithXdata.Position, _
                                       xData.Direction, _
                                       xData.Diameter_ud, _
                                       False)
-            Return result
         End If
 
         ' In all the other cases, return Nothing

@@ -284,9 +284,7 @@ Public Class SecBars
                                         ByVal lineWithXdata As Line) As SecBars
 
         Dim iXdataSecBars As New XdataSecBars
-        Dim isReadingSuccessful As Boolean = iXdataSecBars.Read(lineWithXdata)
-
-        If isReadingSuccessful Then
+        If iXdataSecBars.Read(lineWithXdata) Then
             Dim result As SecBars
             ' Check if is a proper SecBars
             Select Case iXdataSecBars.Mode

@@ -126,9 +126,7 @@ Public Class Utility
 	'''<param name="entitiesIn">Entities to add</param>
 	'''<returns>Return a collection of added entities' ObjectIds</returns>
 	Public Shared Function AddToModelSpace(ByVal DBIn As Database, ByVal entitiesIn As List(Of Entity)) As ObjectIdCollection
-		Dim outputObjectsIds As New ObjectIdCollection
-		outputObjectsIds = AddToBTR(DBIn, entitiesIn, BlockTableRecord.ModelSpace)
-		Return outputObjectsIds
+		Return AddToBTR(DBIn, entitiesIn, BlockTableRecord.ModelSpace)
 	End Function
 	''' <summary>
 	'''  Add a list of entities to model space
@@ -137,9 +135,7 @@ Public Class Utility
 	'''<param name="entitiesIn">Entities to add</param>
 	'''<returns>Return a collection of added entities' ObjectIds</returns>
 	Public Shared Function AddToModelSpace(ByVal DBIn As Database, ByVal entitiesIn As DBObjectCollection) As ObjectIdCollection
-		Dim outputObjectsIds As New ObjectIdCollection
-		outputObjectsIds = AddToBTR(DBIn, entitiesIn, BlockTableRecord.ModelSpace)
-		Return outputObjectsIds
+		Return AddToBTR(DBIn, entitiesIn, BlockTableRecord.ModelSpace)
 	End Function
 
 	''' <summary>
@@ -160,9 +156,7 @@ Public Class Utility
 	'''<param name="entitiesIn">Entities to add</param>
 	'''<returns>Return a collection of added entities' ObjectIds</returns>
 	Public Shared Function AddToPaperSpace(ByVal DBIn As Database, ByVal entitiesIn As List(Of Entity)) As ObjectIdCollection
-		Dim outputObjectsIds As New ObjectIdCollection
-		outputObjectsIds = AddToBTR(DBIn, entitiesIn, BlockTableRecord.PaperSpace)
-		Return outputObjectsIds
+		Return AddToBTR(DBIn, entitiesIn, BlockTableRecord.PaperSpace)
 	End Function
 	''' <summary>
 	'''  Add a list of entities to paper space
@@ -171,9 +165,7 @@ Public Class Utility
 	'''<param name="entitiesIn">Entities to add</param>
 	'''<returns>Return a collection of added entities' ObjectIds</returns>
 	Public Shared Function AddToPaperSpace(ByVal DBIn As Database, ByVal entitiesIn As DBObjectCollection) As ObjectIdCollection
-		Dim outputObjectsIds As New ObjectIdCollection
-		outputObjectsIds = AddToBTR(DBIn, entitiesIn, BlockTableRecord.PaperSpace)
-		Return outputObjectsIds
+		Return AddToBTR(DBIn, entitiesIn, BlockTableRecord.PaperSpace)
 	End Function
 
 	''' <summary>
@@ -187,8 +179,7 @@ Public Class Utility
 		Using trans As Transaction = DBIn.TransactionManager.StartTransaction
 			' CurrentSpaceId follows the active space, so the target changes when the user
 			' switches between model space and a layout.
-			Dim btCurrentSpace As ObjectId = DBIn.CurrentSpaceId
-			Dim btrBTR As BlockTableRecord = btCurrentSpace.GetObject(OpenMode.ForWrite)
+			Dim btrBTR As BlockTableRecord = DBIn.CurrentSpaceId.GetObject(OpenMode.ForWrite)
 			'add entities
 			For Each entityIn As Entity In entitiesIn
 				btrBTR.AppendEntity(entityIn)
@@ -224,8 +215,7 @@ Public Class Utility
 	Public Shared Function AddToCurrentSpace(ByVal DBIn As Database, ByVal entitiesIn As DBObjectCollection) As ObjectIdCollection
 		Dim outputObjectsIds As New ObjectIdCollection
 		Using trans As Transaction = DBIn.TransactionManager.StartTransaction
-			Dim btCurrentSpace As ObjectId = DBIn.CurrentSpaceId
-			Dim btrBTR As BlockTableRecord = btCurrentSpace.GetObject(OpenMode.ForWrite)
+			Dim btrBTR As BlockTableRecord = DBIn.CurrentSpaceId.GetObject(OpenMode.ForWrite)
 			'add entities
 			For Each entityIn In entitiesIn
 				btrBTR.AppendEntity(entityIn)
@@ -309,8 +299,7 @@ Public Class Utility
 	'''<param name="myDwg">Current document</param>
 	'''<returns>Return the Point3d expressed in global coordinates</returns>
 	Public Shared Function ToGlobal(ByVal myLocalPoint3d As Point3d, ByVal myDwg As Document) As Point3d
-		Dim myMatrix As Matrix3d = myDwg.Editor.CurrentUserCoordinateSystem
-		Return (myLocalPoint3d.TransformBy(myMatrix))
+		Return myLocalPoint3d.TransformBy(myDwg.Editor.CurrentUserCoordinateSystem)
 	End Function
 	''' <summary>
 	'''  Transform a LocalVector3d to GlobalVector3d
@@ -319,8 +308,7 @@ Public Class Utility
 	'''<param name="myDwg">Current document</param>
 	'''<returns>Return the Vector3d expressed in global coordinates</returns>
 	Public Shared Function ToGlobal(ByVal myLocalVector3d As Vector3d, ByVal myDwg As Document) As Vector3d
-		Dim myMatrix As Matrix3d = myDwg.Editor.CurrentUserCoordinateSystem
-		Return (myLocalVector3d.TransformBy(myMatrix))
+		Return myLocalVector3d.TransformBy(myDwg.Editor.CurrentUserCoordinateSystem)
 	End Function
 	''' <summary>
 	'''  Transform a LocalAngle to GlobalAngle
@@ -684,8 +672,7 @@ Public Class Utility
 	Public Shared Function GetLayerNames(ByVal DatabaseIn As Database) As List(Of String)
 		Dim layerNamesList As New List(Of String)
 		Using transaction As Transaction = DatabaseIn.TransactionManager.StartTransaction
-			Dim btLayerTableId As ObjectId = DatabaseIn.LayerTableId
-			Dim btLayerTable As LayerTable = btLayerTableId.GetObject(OpenMode.ForRead)
+			Dim btLayerTable As LayerTable = DatabaseIn.LayerTableId.GetObject(OpenMode.ForRead)
 			For Each layerId In btLayerTable
 				Dim btLayerTableRecord As LayerTableRecord = layerId.GetObject(OpenMode.ForRead)
 				layerNamesList.Add(btLayerTableRecord.Name)
@@ -857,8 +844,7 @@ Public Class Utility
 	''' 
 	Public Shared Function To2d(ByVal point3dIn As Point3d) As Point2d
 		' Z is simply dropped in the same coordinate system. No UCS projection is applied.
-		Dim point2d As New Point2d(point3dIn.X, point3dIn.Y)
-		Return point2d
+		Return New Point2d(point3dIn.X, point3dIn.Y)
 	End Function
 	''' <summary>
 	'''  From 3D Vector to 2D Vector, removing the z component (dropping so auto-projecting)
@@ -867,8 +853,7 @@ Public Class Utility
 	'''<returns>Returns a 2D Vector created by dropping the 3D Vector coordinates that are perpendicular to the XY plane</returns>
 	''' 
 	Public Shared Function To2d(ByVal vector3dIn As Vector3d) As Vector2d
-		Dim vect2d As New Vector2d(vector3dIn.X, vector3dIn.Y)
-		Return vect2d
+		Return New Vector2d(vector3dIn.X, vector3dIn.Y)
 	End Function
 	''' <summary>
 	'''  From 2D Point to 3D Point, adding a zeor z component
@@ -877,8 +862,7 @@ Public Class Utility
 	'''<returns>Returns a 3D point created by adding a zero z component</returns>
 	''' 
 	Public Shared Function To3d(ByVal point2dIn As Point2d) As Point3d
-		Dim point3d As New Point3d(point2dIn.X, point2dIn.Y, 0)
-		Return point3d
+		Return New Point3d(point2dIn.X, point2dIn.Y, 0)
 	End Function
 	''' <summary>
 	'''  From 2D Vector to 3D Vector, adding a zeor z component
@@ -887,8 +871,7 @@ Public Class Utility
 	'''<returns>Returns a 3D Vector created by adding a zero z component</returns>
 	''' 
 	Public Shared Function To3d(ByVal vector2dIn As Vector2d) As Vector3d
-		Dim vect3d As New Vector3d(vector2dIn.X, vector2dIn.Y, 0)
-		Return vect3d
+		Return New Vector3d(vector2dIn.X, vector2dIn.Y, 0)
 	End Function
 #End Region
 #Region "Math"
@@ -1046,8 +1029,7 @@ Public Class Utility
 		If databaseIn Is Nothing Then Exit Sub
 		If layerName = Nothing Then Exit Sub
 		Using trans As Transaction = databaseIn.TransactionManager.StartTransaction
-			Dim btLayerTable As ObjectId = databaseIn.LayerTableId
-			Dim bt_layer As LayerTable = btLayerTable.GetObject(OpenMode.ForRead)
+			Dim bt_layer As LayerTable = databaseIn.LayerTableId.GetObject(OpenMode.ForRead)
 			If Not bt_layer.Has(layerName) Then
 				bt_layer.UpgradeOpen()
 				Dim layerRecord As New LayerTableRecord
@@ -1231,8 +1213,7 @@ Public Class Utility
 	Public Shared Function GetHandle(ByVal stringHandle As String) As Handle
 		' The string is read as hexadecimal. For example, "1A3" gives 419. Text that is not hex
 		' throws FormatException, and values beyond Int64 throw OverflowException.
-		Dim hand As New Handle(Int64.Parse(stringHandle, Globalization.NumberStyles.HexNumber))
-		Return hand
+		Return New Handle(Int64.Parse(stringHandle, Globalization.NumberStyles.HexNumber))
 	End Function
 
 	''' <summary>
