@@ -518,14 +518,14 @@ Public Class BBS
 			L.Notes = input.Mark.Notes
 			res.Add(L)
 		Next
-		Dim totalMas As Double = 0
+		Dim totalMass As Double = 0
 		For Each L As LineData In res
-			totalMas += L.Mass_kg
+			totalMass += L.Mass_kg
 		Next
 		For Each L As LineData In res
 			' An empty input or zero lengths give a zero total, so Percent is set to 0 instead
 			' of dividing by zero. Before rounding, the percentages sum to 100.
-			If totalMas <> 0 Then L.Percent = L.Mass_kg / totalMas * 100 Else L.Percent = 0
+			If totalMass <> 0 Then L.Percent = L.Mass_kg / totalMass * 100 Else L.Percent = 0
 		Next
 		Return res
 	End Function
@@ -595,7 +595,7 @@ Public Class BBS
 		Return res
 	End Function
 	''' <summary>
-	''' Same sum as totalMas in GetLineDatas, so the footer agrees with the percentages.
+	''' Same sum as totalMass in GetLineDatas, so the footer agrees with the percentages.
 	''' </summary>
 	Private Function getTotalMass_kg(ByVal lineDatas As List(Of LineData)) As Double
 		Dim res As Double = 0

@@ -248,7 +248,7 @@ Public Class TextCell
             dbTexts.Add(MyDbText)
         Next
 
-        'ruoto e trasflo i testi
+        'ruoto e traslo i testi
         Dim rotation As Matrix3d = Matrix3d.Rotation(box.Angle_rad, Vector3d.ZAxis, originPoint)
         Dim toBox As Matrix3d = Matrix3d.Displacement(originPoint.GetVectorTo(box.Center))
         For Each dbText As DBText In dbTexts

@@ -55,7 +55,7 @@ Public Class CenterLine
         Return True
     End Function
     ''' <summary>
-    ''' appende un tratto cutvo continuo
+    ''' appende un tratto curvo continuo
     ''' </summary>
     ''' <param name="datiTrattoCurvoContinuo"></param>
     ''' <returns></returns>

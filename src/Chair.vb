@@ -88,8 +88,8 @@ Public Class Chair
         VerticaleApp = (Rebar_RayPlusThickness_ud + 0.5 * thickness_ud) * Math.Tan(Math.PI / 8)
         Dim lengthRiga4_ud As Double
         lengthRiga4_ud = bodyHeigth_ud - 0.5 * thickness_ud - VerticaleApp
-        Dim lenghtRiga5_ud As Double
-        lenghtRiga5_ud = feetLength_ud - VerticaleApp
+        Dim lengthRiga5_ud As Double
+        lengthRiga5_ud = feetLength_ud - VerticaleApp
 
         '         verifiche
         If lengthRiga1_ud <= 0 Then Me.mIsValid = False : Exit Sub
@@ -97,7 +97,7 @@ Public Class Chair
         ' Dispose check before use.
         If lengthRiga2_ud - BendingRadius_ud <= 0 Then Me.mIsValid = False : Exit Sub
         If lengthRiga4_ud - BendingRadius_ud <= 0 Then Me.mIsValid = False : Exit Sub
-        If lenghtRiga5_ud <= 0 Then Me.mIsValid = False : Exit Sub
+        If lengthRiga5_ud <= 0 Then Me.mIsValid = False : Exit Sub
         mIsValid = True
 
         '         disegno della sedia
@@ -119,11 +119,11 @@ Public Class Chair
         Dim PuntoC As Point3d 'vertice finale riga 4
         PuntoC = PuntoB - lengthRiga4_ud * yDirection        '         riga 4
         mRebar.BuildMe(New NodeInput(PuntoC))
-        mRebar.BuildMe(New AngleRadiusCurvedSectionInput(Math.PI / 4, Rebar_RayPlusThickness_ud))        '         quarto di circonferenza
+        mRebar.BuildMe(New AngleRadiusCurvedSectionInput(Math.PI / 4, Rebar_RayPlusThickness_ud))        '         ottavo di circonferenza
         PuntoVert = mRebar.CenterLine.VerticeFinal
         Dim PuntoA_prime As Point3d
         ' The last foot runs in the same diagonal direction as the first.
-        PuntoA_prime = PuntoVert + (lenghtRiga5_ud / Math.Sqrt(2)) * (xDirection - yDirection)
+        PuntoA_prime = PuntoVert + (lengthRiga5_ud / Math.Sqrt(2)) * (xDirection - yDirection)
         mRebar.BuildMe(New NodeInput(PuntoA_prime))
 
     End Sub

@@ -97,7 +97,7 @@ Public Class CommandAREdit
             ElseIf selectedModality = "Double line" Then
                 .Modality = Rebar.Modality.DoubleLine
             End If
-            .IncludeLocalDimensions = form.CheckBoxInlcudeLocalDimension.Checked
+            .IncludeLocalDimensions = form.CheckBoxIncludeLocalDimension.Checked
             .Hide45 = form.CheckBoxHide45.Checked
             .Hide90 = form.CheckBoxHide90.Checked
             .Hide135 = form.CheckBoxHide135.Checked

@@ -45,7 +45,7 @@ Public Class CommandAppend
         Using MyTrans As Transaction = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction()
             Dim MyPolylineForEditing As Polyline
             MyPolylineForEditing = CType(MyPRes.ObjectId.GetObject(OpenMode.ForWrite), Polyline)
-            'ettualizzo la polyline
+            'attualizzo la polyline
             MyPolylineForEditing.AddVertexAt(IndexOfStart, To2d(ToGlobal(NewVertice, MyDoc)), 0, 0, 0)
 
             'commit

@@ -19,7 +19,7 @@ Public Class CommandNewScale
 
         Dim newScale As Double
 
-        'Is there an immpied selection?
+        'Is there an implied selection?
         If selectionResult.Status <> PromptStatus.OK Then
             autoRebarObjects = False
         Else

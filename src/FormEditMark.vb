@@ -218,7 +218,7 @@ Public Class FormEditMark
     ' KeyPress handlers control what characters can be entered by the user.
 
     Private Sub RadioButtonManual_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles RadioButtonManual.KeyPress
-        ' Defeat [Speacebar] function of selecting/deselecting the radio button
+        ' Defeat [Spacebar] function of selecting/deselecting the radio button
         PerformEnterOKEscapeCancel(e)
         ' Every key is swallowed after Enter and Esc are handled, so the spacebar cannot toggle
         ' the mode.
@@ -258,13 +258,13 @@ Public Class FormEditMark
     End Sub
 
     Private Sub RadioButtonDimension_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles RadioButtonDimension.KeyPress
-        ' Defeat [Speacebar] function of selecting/deselecting the radio button
+        ' Defeat [Spacebar] function of selecting/deselecting the radio button
         PerformEnterOKEscapeCancel(e)
         e.Handled = True
     End Sub
 
     Private Sub ButtonDimension_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ButtonDimension.KeyPress
-        ' Defeat [Speacebar] function of triggering the button
+        ' Defeat [Spacebar] function of triggering the button
         PerformEnterOKEscapeCancel(e)
         e.Handled = True
     End Sub

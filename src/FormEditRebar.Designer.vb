@@ -27,7 +27,7 @@ Partial Class FormEditRebar
         Me.TextBoxDiameter = New System.Windows.Forms.TextBox()
         Me.LabelDiameterUnit = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.CheckBoxInlcudeLocalDimension = New System.Windows.Forms.CheckBox()
+        Me.CheckBoxIncludeLocalDimension = New System.Windows.Forms.CheckBox()
         Me.ComboBoxModality = New System.Windows.Forms.ComboBox()
         Me.ButtonCancel = New System.Windows.Forms.Button()
         Me.ButtonOk = New System.Windows.Forms.Button()
@@ -80,16 +80,16 @@ Partial Class FormEditRebar
         Me.Label3.TabIndex = 3
         Me.Label3.Text = "Modality:"
         '
-        'CheckBoxInlcudeLocalDimension
+        'CheckBoxIncludeLocalDimension
         '
-        Me.CheckBoxInlcudeLocalDimension.AutoSize = True
-        Me.CheckBoxInlcudeLocalDimension.Location = New System.Drawing.Point(18, 106)
-        Me.CheckBoxInlcudeLocalDimension.Margin = New System.Windows.Forms.Padding(6)
-        Me.CheckBoxInlcudeLocalDimension.Name = "CheckBoxInlcudeLocalDimension"
-        Me.CheckBoxInlcudeLocalDimension.Size = New System.Drawing.Size(281, 29)
-        Me.CheckBoxInlcudeLocalDimension.TabIndex = 3
-        Me.CheckBoxInlcudeLocalDimension.Text = "Display local dimensions"
-        Me.CheckBoxInlcudeLocalDimension.UseVisualStyleBackColor = True
+        Me.CheckBoxIncludeLocalDimension.AutoSize = True
+        Me.CheckBoxIncludeLocalDimension.Location = New System.Drawing.Point(18, 106)
+        Me.CheckBoxIncludeLocalDimension.Margin = New System.Windows.Forms.Padding(6)
+        Me.CheckBoxIncludeLocalDimension.Name = "CheckBoxIncludeLocalDimension"
+        Me.CheckBoxIncludeLocalDimension.Size = New System.Drawing.Size(281, 29)
+        Me.CheckBoxIncludeLocalDimension.TabIndex = 3
+        Me.CheckBoxIncludeLocalDimension.Text = "Display local dimensions"
+        Me.CheckBoxIncludeLocalDimension.UseVisualStyleBackColor = True
         '
         'ComboBoxModality
         '
@@ -229,7 +229,7 @@ Partial Class FormEditRebar
         Me.Controls.Add(Me.ButtonCancel)
         Me.Controls.Add(Me.ButtonOk)
         Me.Controls.Add(Me.ComboBoxModality)
-        Me.Controls.Add(Me.CheckBoxInlcudeLocalDimension)
+        Me.Controls.Add(Me.CheckBoxIncludeLocalDimension)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.LabelDiameterUnit)
         Me.Controls.Add(Me.TextBoxDiameter)
@@ -248,7 +248,7 @@ Partial Class FormEditRebar
     Friend WithEvents TextBoxDiameter As System.Windows.Forms.TextBox
     Friend WithEvents LabelDiameterUnit As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents CheckBoxInlcudeLocalDimension As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxIncludeLocalDimension As System.Windows.Forms.CheckBox
     Friend WithEvents ComboBoxModality As System.Windows.Forms.ComboBox
     Friend WithEvents ButtonCancel As System.Windows.Forms.Button
     Friend WithEvents ButtonOk As System.Windows.Forms.Button

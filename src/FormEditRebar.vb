@@ -34,11 +34,11 @@ Public Class FormEditRebar
         CheckButtonOk()
     End Sub
 
-    Private Sub CheckBoxInlcudeLocalDimension_CheckedChanged(sender As Object, e As System.EventArgs) Handles CheckBoxInlcudeLocalDimension.CheckedChanged
+    Private Sub CheckBoxIncludeLocalDimension_CheckedChanged(sender As Object, e As System.EventArgs) Handles CheckBoxIncludeLocalDimension.CheckedChanged
         CheckButtonOk()
     End Sub
 
-    Private Sub CheckBoxInlcudeLocalDimension_KeyPress(sender As Object, e As KeyPressEventArgs) Handles CheckBoxInlcudeLocalDimension.KeyPress
+    Private Sub CheckBoxIncludeLocalDimension_KeyPress(sender As Object, e As KeyPressEventArgs) Handles CheckBoxIncludeLocalDimension.KeyPress
         PerformEnterOKEscapeCancel(e)
     End Sub
 
@@ -116,7 +116,7 @@ Public Class FormEditRebar
             Case Rebar.Modality.DoubleLine
                 ComboBoxModality.SelectedItem = "Double line"
         End Select
-        CheckBoxInlcudeLocalDimension.Checked = xData.IncludeLocalDimensions
+        CheckBoxIncludeLocalDimension.Checked = xData.IncludeLocalDimensions
         CheckBoxHide45.Checked = xData.Hide45
         CheckBoxHide90.Checked = xData.Hide90
         CheckBoxHide135.Checked = xData.Hide135

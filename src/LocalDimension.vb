@@ -345,7 +345,7 @@ Public Class LocalDimension
     ''' </summary>
     Private Sub SetMe()
 
-        'Cancello la tabella esistente
+        'Cancello il testo esistente
         If Not imNew AndAlso Not Text Is Nothing Then
             If Not Text.IsDisposed Then
                 Dispose()

@@ -713,7 +713,7 @@ Partial Public Class Mark
     ''' <param name="doc"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function GestListOfMarkNumbers(ByVal doc As Document) As List(Of Integer)
+    Public Shared Function GetListOfMarkNumbers(ByVal doc As Document) As List(Of Integer)
         ' Returns an empty list when the selection doesn't succeed, including when no marks are
         ' found.
         Dim result As PromptSelectionResult = EditorAutoRebar.SelectAllMarks(doc)
@@ -754,7 +754,7 @@ Partial Public Class Mark
         ' Counts upwards from startingNumber until it reaches a number not in use. For example,
         ' with used numbers {1, 2, 3, 5}, a start of 2 returns 4 and a start of 5 returns 6. The
         ' start itself is not checked against zero or negatives.
-        Dim markNumbers As List(Of Integer) = GestListOfMarkNumbers(doc)
+        Dim markNumbers As List(Of Integer) = GetListOfMarkNumbers(doc)
         Dim retval As Integer = startingNumber
         Do
             If markNumbers.Contains(retval) = False Then Exit Do

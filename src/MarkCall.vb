@@ -363,7 +363,7 @@ Public Class MarkObjects
         ' Gaps are counted only between texts. Widths 3, 5 and 4 with deltaLineX 1 give 14. With
         ' no texts this is -deltaLineX, and the loop below does not run.
         textsLength += (l.Count - 1) * deltaLineX
-        '   Disponogo i testi
+        '   Dispongo i testi
         For k As Integer = 2 To DBTextList.Count
             ' textsLength is computed once before this loop, so the layout is all or nothing.
             ' Either every text fits and they sit in one row along the leader, each after the
@@ -529,7 +529,7 @@ Public Structure MarkStrings
         ' and its rounded value, with no unit suffix.
         Diameter &= "Φ"
         Diameter &= Math.Round(Units.Convert(diameter_mm, UnitsValue.Millimeters, Options.Current.Units.RebarDiameterUnit), Options.Current.Digits.RebarDiameterDigits).ToString
-        'Creaiamo gli altri output
+        'Creiamo gli altri output
         If spacing_ud <> 0 Then Diameter &= "/" & Math.Round(Units.Convert(spacing_ud, Options.Current.Units.ModelUnit, Options.Current.Units.SpacingUnit), Options.Current.Digits.SpacingDigits).ToString
         L = "" '   Start text
         L &= "L="
@@ -597,7 +597,7 @@ Public Class MarkSymbol
     Private mCircleSymbol As Polyline
 
     ''' <summary>
-    ''' DBText e cerchiotello
+    ''' DBText e cerchietto
     ''' </summary>
     ''' <value></value>
     ''' <returns></returns>
@@ -640,7 +640,7 @@ Public Class MarkSymbol
     ''' Costruttore
     ''' </summary>
     ''' <param name="text"></param>
-    ''' <param name="center">Punto d'inserimento del mark symbol, che niene fatto coincidere con punto medio segmento DBText</param>
+    ''' <param name="center">Punto d'inserimento del mark symbol, che viene fatto coincidere con punto medio segmento DBText</param>
     ''' <param name="rotation_rad">Angolo di rotazione in radianti orario a partire da asse X</param>
     ''' <remarks>
     ''' Vengono settate la proprietà che riporta le dimensioni di ingombro e gli oggetti della polyline e del DBText
@@ -653,16 +653,16 @@ Public Class MarkSymbol
             mIsvalid = 0
             Exit Sub
         End If
-        'Creaiamo il DBText
+        'Creiamo il DBText
         mDBText = New DBText
         mDBText.Position = Point3d.Origin
         mDBText.TextString = text
         mDBText.TextStyleId = Styles.TextStyle.Id(db)
         mDBText.Height = textHeight_ud
-        'Creiamo imn Cerchietto in Point d'origine del DBText
+        'Creiamo un Cerchietto in Point d'origine del DBText
         Dim textExtents As Extents3d = mDBText.GeometricExtents
         Dim textLen As Double = textExtents.MaxPoint.X - textExtents.MinPoint.X
-        'Normalizziamo il testo in modo che il suo punto mediuo coincida con l'origine
+        'Normalizziamo il testo in modo che il suo punto medio coincida con l'origine
         mDBText.Position = Point3d.Origin - 0.5 * textLen * Vector3d.XAxis - 0.5 * textHeight_ud * Vector3d.YAxis
         ' Gap and side padding r scale with the text height, so the symbol keeps its proportions
         ' at any scale.
@@ -680,7 +680,7 @@ Public Class MarkSymbol
         Dim pib As Point2d = Point2d.Origin + 0.5 * straightLength * Vector2d.XAxis + 0.5 * cSimbolDiameter * Vector2d.YAxis
         Dim pfb As Point2d = pib - cSimbolDiameter * Vector2d.YAxis
         Dim pfa As Point2d = pia - cSimbolDiameter * Vector2d.YAxis
-        'Creaiamo la polyline
+        'Creiamo la polyline
         mCircleSymbol = New Polyline
         ' Vertices 1 and 3 carry a bulge of -1, a half circle. The closed outline is two straight
         ' sides of length straightLength joined by round ends of diameter cSimbolDiameter. When

@@ -81,7 +81,7 @@ Public Class Options
 
     Private Shared mCallDisplayD As Boolean
     Private Shared mCallDisplayN As Boolean 'number of bars
-    Private Shared mCallDisplayL As Boolean 'length of bar when compoosed
+    Private Shared mCallDisplayL As Boolean 'length of bar when composed
     Private Shared mCallDisplayE As Boolean 'extension
     Private Shared mCallDisplayNotes As Boolean 'notes
 
@@ -294,7 +294,7 @@ Public Class Options
       End Property
 
       ''' <summary>
-      ''' Determines the drawing of a rebar based on the opstions.
+      ''' Determines the drawing of a rebar based on the options.
       ''' Things not included are:
       ''' -display of the hooks: based on the hooks on the element and on option.
       ''' -display of crosstie bends

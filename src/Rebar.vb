@@ -967,7 +967,7 @@ Public Class Rebar
             'Condizione di partenza 2 : penultimo tratto rettilineo
             '==========================================================================================================
             Dim myPenultimateSectionInitialPoint As Point3d = myPenultimateSection.PointInitial()
-            Dim myLastSectionIntialPoint As Point3d = myLastSection.PointInitial()
+            Dim myLastSectionInitialPoint As Point3d = myLastSection.PointInitial()
             'Verifica che la somma delle lunghezze dei tratti precedenti con quella del nuovo tratto che ne deriva non superi quelle delle centerline precedenti e verifica
             'che quella finale e la tangente iniziale (dopo l'eventuale cambio di direzione pari a SignedAngle) non siano allineate con il punto di input
             If Sono3PuntiAllineati(myPenultimateSectionInitialPoint, myLastPoint_p, input_p) Then Return False 'tratti allineati
@@ -1003,7 +1003,7 @@ Public Class Rebar
             Me.OverruledCenterLine.RemoveLast
             Me.OverruledCenterLine.Add(
               New StraightSection(
-                  myLastSectionIntialPoint,
+                  myLastSectionInitialPoint,
                   curvedSectionBeginPoint
               )
             )
@@ -1058,11 +1058,11 @@ Public Class Rebar
     '
     Private Function OffsetVertice(trattoDrittoIn As StraightSection, SectionPointIn As SectionPoint, offsetSinistro As Double) As Point3d
         OffsetVertice = New Point3d() 'valore che non verra' mai utilizzato,solo per incontrare la condizione di definizione di funzione in tutti i casi
-        Dim myInitialPerpendicualr As Vector3d = trattoDrittoIn.TangenteInitial.GetNormal.GetPerpendicularVector
+        Dim myInitialPerpendicular As Vector3d = trattoDrittoIn.TangenteInitial.GetNormal.GetPerpendicularVector
         If SectionPointIn = SectionPoint.Initial Then
-            Return trattoDrittoIn.PointInitial + offsetSinistro * myInitialPerpendicualr
+            Return trattoDrittoIn.PointInitial + offsetSinistro * myInitialPerpendicular
         ElseIf SectionPointIn = SectionPoint.Final Then
-            Return trattoDrittoIn.PointFinal + offsetSinistro * myInitialPerpendicualr
+            Return trattoDrittoIn.PointFinal + offsetSinistro * myInitialPerpendicular
         End If
     End Function
     '
@@ -1070,11 +1070,11 @@ Public Class Rebar
     '
     Private Function OffsetVertice(trattoCurvoIn As CurvedSection, SectionPointIn As SectionPoint, offsetSinistro As Double) As Point3d
         If SectionPointIn = SectionPoint.Initial Then
-            Dim myInitialPerpendicualr As Vector3d = trattoCurvoIn.TangenteInitial.GetNormal.GetPerpendicularVector
-            Return trattoCurvoIn.PointInitial + offsetSinistro * myInitialPerpendicualr
+            Dim myInitialPerpendicular As Vector3d = trattoCurvoIn.TangenteInitial.GetNormal.GetPerpendicularVector
+            Return trattoCurvoIn.PointInitial + offsetSinistro * myInitialPerpendicular
         ElseIf SectionPointIn = SectionPoint.Final Then
-            Dim myFinalPerpendicualr As Vector3d = trattoCurvoIn.TangenteFinal.GetNormal.GetPerpendicularVector
-            Return trattoCurvoIn.PointFinal + offsetSinistro * myFinalPerpendicualr
+            Dim myFinalPerpendicular As Vector3d = trattoCurvoIn.TangenteFinal.GetNormal.GetPerpendicularVector
+            Return trattoCurvoIn.PointFinal + offsetSinistro * myFinalPerpendicular
         End If
     End Function
     '
@@ -1191,12 +1191,12 @@ Public Class Rebar
     '
     '
     Public Shared Function TryAddLinkedHandleToRebar(db As Database, rebarHandle As Handle, objectToLinkHandle As Handle) As Boolean
-        Dim rebaObjectId As New ObjectId
-        If db.TryGetObjectId(rebarHandle, rebaObjectId) Then
+        Dim rebarObjectId As New ObjectId
+        If db.TryGetObjectId(rebarHandle, rebarObjectId) Then
             ' An erased or unknown bar handle returns False and nothing is written.
-            If rebaObjectId.IsErased Then Return False
+            If rebarObjectId.IsErased Then Return False
             Using myTransaction As Transaction = db.TransactionManager.StartTransaction
-                Dim myDBOBject As DBObject = rebaObjectId.GetObject(OpenMode.ForRead)
+                Dim myDBOBject As DBObject = rebarObjectId.GetObject(OpenMode.ForRead)
                 If TypeOf myDBOBject Is Polyline Then
                     Dim myPolyline As Polyline = myDBOBject
                     If XdataRebar.ContainsRebarXData(myPolyline) Then

@@ -150,8 +150,7 @@ Public Class SecBar
         '*************************************
         '-Secondary circle
         '*************************************
-        'creates the polyline
-        'add the width
+        'creates the circle
         Dim secCircle As New Circle(Me.Position, Vector3d.ZAxis, 0.5 * Me.Diameter_ud)
 
 

@@ -116,7 +116,7 @@ Public Class CurvedSection : Inherits Section
         ' With a zero radius or angle no arc is kept, so the point, tangent and length
         ' properties cannot be read on this instance.
         If radius = 0.0 Or signedAngle = 0.0 Then
-            ' Indefinite sectionphase: missing tangent
+            ' Undefined section: no arc
             Me.mArco3d = Nothing
         Else
             Dim versoIdeale As Vector3d = startTangent.GetPerpendicularVector
@@ -207,7 +207,7 @@ Public Class CurvedSection : Inherits Section
                 ' Line2d1. That line passes through startPoint perpendicular to the tangent,
                 ' so the circle is tangent to startTangent at startPoint.
                 Dim Mirror2d As Point2d = endPoint2d.Mirror(Line2d1)
-                ' Find the circumcircle from three corners's coordinate (Identify how I build the MBR)
+                ' Find the circumcircle from the three points
                 Dim carc2d As New CircularArc2d(startPoint2d, endPoint2d, Mirror2d)
 
                 ' Declare parameters that defines the arc
@@ -226,7 +226,7 @@ Public Class CurvedSection : Inherits Section
                     indicePositivita = -1
                 End If
 
-                ' Use the same sign and counter to make the absinthe rotation
+                ' Use the same sign and counter to make the absolute rotation
                 Dim endDiff As Vector3d = Utility.To3d(center_p.GetVectorTo(endPoint2d))
                 Dim startAngle As Double = 0.0
                 ' The sweep is measured about the chosen normal, so it runs from startPoint to

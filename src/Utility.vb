@@ -41,7 +41,7 @@ Public Class Utility
 	'''  Add a list of entities to a block table record with custom name
 	''' </summary>
 	'''<param name="DBIn">Input Database</param>
-	'''<param name="entitiesIn">Entities colletcion to add</param>
+	'''<param name="entitiesIn">Entities collection to add</param>
 	'''<param name="BTRNameIn">BTR Custom name</param>
 	'''<returns>Return a collection of added entities' ObjectIds</returns>
 	Public Shared Function AddToBTR(ByVal DBIn As Database, ByVal entitiesIn As List(Of Entity), ByVal BTRNameIn As String) As ObjectIdCollection
@@ -75,7 +75,7 @@ Public Class Utility
 	'''  Add a list of entities to a block table record with custom name
 	''' </summary>
 	'''<param name="DBIn">Input Database</param>
-	'''<param name="entitiesIn">Entities colletcion to add</param>
+	'''<param name="entitiesIn">Entities collection to add</param>
 	'''<param name="BTRNameIn">BTR Custom name</param>
 	'''<returns>Return a collection of added entities' ObjectIds</returns>
 	Public Shared Function AddToBTR(ByVal DBIn As Database, ByVal entitiesIn As DBObjectCollection, ByVal BTRNameIn As String) As ObjectIdCollection
@@ -717,7 +717,7 @@ Public Class Utility
 	'''<param name="BlockName">the name of the block to clone</param>
 	'''<param name="SourceDatabase">the source database that contains the block to clone</param>
 	'''<param name="TargetDatabase">the target database in which we clone the block</param>
-	'''<returns>Return the new block's ojbectid</returns>
+	'''<returns>Return the new block's objectid</returns>
 	Function CloneBlock(ByVal BlockName As String, ByVal SourceDatabase As Database, ByVal TargetDatabase As Database) As ObjectId
 		Using trtb As Transaction = TargetDatabase.TransactionManager.StartTransaction
 			Dim btTarget As BlockTable = TargetDatabase.BlockTableId.GetObject(OpenMode.ForWrite)
@@ -745,7 +745,7 @@ Public Class Utility
 	'''<param name="LayerName">the name of the layer to clone</param>
 	'''<param name="SourceDatabase">the source database that contains the layer to clone</param>
 	'''<param name="TargetDatabase">the target database in which we clone the layer</param>
-	'''<returns>Return the new layers' ojbectid</returns>
+	'''<returns>Return the new layers' objectid</returns>
 	Function CloneLayer(ByVal LayerName As String, ByVal SourceDatabase As Database, ByVal TargetDatabase As Database) As ObjectId
 		Using trtb As Transaction = TargetDatabase.TransactionManager.StartTransaction
 			Dim btTarget As LayerTable = TargetDatabase.LayerTableId.GetObject(OpenMode.ForWrite)
@@ -769,7 +769,7 @@ Public Class Utility
 	'''<param name="LinetypeName">the name of the linetype to clone</param>
 	'''<param name="SourceDatabase">the source database that contains the linetype to clone</param>
 	'''<param name="TargetDatabase">the target database in which we clone the linetype</param>
-	'''<returns>Return the new linetypes' ojbectid</returns>
+	'''<returns>Return the new linetypes' objectid</returns>
 	Function CloneLinetype(ByVal LinetypeName As String, ByVal SourceDatabase As Database, ByVal TargetDatabase As Database) As ObjectId
 		Using trtb As Transaction = TargetDatabase.TransactionManager.StartTransaction
 			Dim btTarget As LinetypeTable = TargetDatabase.LinetypeTableId.GetObject(OpenMode.ForWrite)
@@ -790,7 +790,7 @@ Public Class Utility
 #End Region
 
 	''' <summary>
-	''' Divide a line with requested number of smegment and returns a collection containing the vertex points
+	''' Divide a line with requested number of segment and returns a collection containing the vertex points
 	''' </summary>
 	'''<param name="startPoint">Start point of the line</param>
 	'''<param name="endPoint">End point of the line</param>
@@ -856,7 +856,7 @@ Public Class Utility
 		Return New Vector2d(vector3dIn.X, vector3dIn.Y)
 	End Function
 	''' <summary>
-	'''  From 2D Point to 3D Point, adding a zeor z component
+	'''  From 2D Point to 3D Point, adding a zero z component
 	''' </summary>
 	'''<param name="point2dIn">2D Point</param>
 	'''<returns>Returns a 3D point created by adding a zero z component</returns>
@@ -865,7 +865,7 @@ Public Class Utility
 		Return New Point3d(point2dIn.X, point2dIn.Y, 0)
 	End Function
 	''' <summary>
-	'''  From 2D Vector to 3D Vector, adding a zeor z component
+	'''  From 2D Vector to 3D Vector, adding a zero z component
 	''' </summary>
 	'''<param name="vector2dIn">2D Vector</param>
 	'''<returns>Returns a 3D Vector created by adding a zero z component</returns>
