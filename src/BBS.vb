@@ -83,7 +83,7 @@ Public Class BBS
 	''' Value is in kilograms and is set by the constructor. Only the footer text converts it to
 	''' the display unit.
 	''' </summary>
-	Public ReadOnly Property TotalMass_cu As Double
+	Public ReadOnly Property TotalMass_kg As Double
 		Get
 			Return mTotalMass_kg
 		End Get
@@ -204,14 +204,14 @@ Public Class BBS
 	Private Sub SetMe(ByVal db As Database, ByVal BBSInputs As List(Of BBSInput), ByVal position As Point3d, angle_rad As Double)
 		Dim lineDatas As List(Of LineData) = GetLineDatas(BBSInputs)
 		'get maximum BH for each column
-		Dim BHMark As BH = getMaxBH2(Titles.Mark)
-		Dim BHDiameter As BH = getMaxBH2(Titles.Diameter)
-		Dim BHShape As BH = getMaxBH2(Titles.Shape)
-		Dim BHLength As BH = getMaxBH2(Titles.Length)
-		Dim BHQuantity As BH = getMaxBH2(Titles.Quantity)
-		Dim BHMass As BH = getMaxBH2(Titles.Mass)
-		Dim BHPercentage As BH = getMaxBH2(Titles.Percentage)
-		Dim BHNotes As BH = getMaxBH2(Titles.Notes)
+		Dim BHMark As BH = GetMaxBHOfStackedLines(Titles.Mark)
+		Dim BHDiameter As BH = GetMaxBHOfStackedLines(Titles.Diameter)
+		Dim BHShape As BH = GetMaxBHOfStackedLines(Titles.Shape)
+		Dim BHLength As BH = GetMaxBHOfStackedLines(Titles.Length)
+		Dim BHQuantity As BH = GetMaxBHOfStackedLines(Titles.Quantity)
+		Dim BHMass As BH = GetMaxBHOfStackedLines(Titles.Mass)
+		Dim BHPercentage As BH = GetMaxBHOfStackedLines(Titles.Percentage)
+		Dim BHNotes As BH = GetMaxBHOfStackedLines(Titles.Notes)
 		Dim BHmarkColumn As BH = GetmaxBHforMarkColumn(lineDatas)
 
 		Dim strLineDatas As List(Of StringLineData) = GetStringLineDatas(lineDatas)
@@ -478,7 +478,7 @@ Public Class BBS
 					strings.Add(lineItem.Notes)
 				Next
 		End Select
-		Return getMaxBH1(strings)
+		Return GetMaxBHOfSingleLines(strings)
 	End Function
 
 	''' <summary>
@@ -533,7 +533,7 @@ Public Class BBS
 	''' Each string is measured in its own one-line cell, giving the widest single entry. The
 	''' cells are disposed only after GetMaxBH has read their objects.
 	''' </summary>
-	Private Function getMaxBH1(ByVal strings As List(Of String)) As BH
+	Private Function GetMaxBHOfSingleLines(ByVal strings As List(Of String)) As BH
 		Dim DBObjects As New DBObjectCollection
 		Dim mPt As New Point3d(-1, 1, 0)
 		Dim tmpBC As New BoundingBox(mPt, 0, 2, 2)
@@ -559,7 +559,7 @@ Public Class BBS
 	''' All strings go into one cell, so the height covers the stacked lines of a multi-line
 	''' title.
 	''' </summary>
-	Public Function getMaxBH2(ByVal strings As List(Of String)) As BH
+	Public Function GetMaxBHOfStackedLines(ByVal strings As List(Of String)) As BH
 		Dim mPt As New Point3d(-1, 1, 0)
 		Dim tmpBC As New BoundingBox(mPt, 0, 2, 2)
 		Using myCell As New TextCell(Database, tmpBC, strings)

@@ -14,7 +14,7 @@ Public Class CommandBBS
     Public Shared Sub Run()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
-        ' Let's check if there are the required 3 layers (Color, Linetype, Lineweight, PrintingStyle) and create them if they don't exist
+        'Check for valid layers, create new ones if necessary
         AutoRebarLayers.ControllaTutti(db)
 
         ' All schedule runs share this one block name, so there is one block definition per

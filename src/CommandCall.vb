@@ -13,7 +13,7 @@ Public Class CommandCall
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         ' The overruling flag is read once at the start and passed to DrawMe.
         Dim isOverruling As Boolean = Options.Current.Rebar.IsOverruling
-        ' Let's check if there are the required 3 layers (Color, Linetype, Lineweight, PrintingStyle) and create them if they don't exist
+        'Check for valid layers, create new ones if necessary
         AutoRebarLayers.ControllaTutti(doc.Database)
 
         ' se l'utente ha preventivamente selezionato una mark, allora do direttamente all'utente la possibbilita' di inserire la call

@@ -12,7 +12,7 @@ Public Class CommandChair
 
     Public Shared Sub Run()
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        ' Let's check if there are the required 3 layers (Color, Linetype, Lineweight, PrintingStyle) and create them if they don't exist
+        'Check for valid layers, create new ones if necessary
         AutoRebarLayers.ControllaTutti(doc.Database)
         ' The rebar can have a line, thick line or a tube-like shape.
         Dim myModality As Rebar.Modality = Options.Current.Rebar.Modality

@@ -9,7 +9,7 @@ Public Class CommandExplodeAll
 
     ''' <summary>
     ''' Explodes, without prompts, every AutoRebar entity of the current space through its explode
-    ''' overrule, as EXPLODE does, then the Bent Bar Symbols. The entities are erased only after
+    ''' overrule, as EXPLODE does, then the bar bending schedules. The entities are erased only after
     ''' all are exploded, because a call is drawn from its mark and a mark from its rebars.
     ''' </summary>
     Public Shared Sub Run()
@@ -57,11 +57,11 @@ Public Class CommandExplodeAll
         ExplodeBBS(db, Utility.CurrentSpaceName(db))
     End Sub
 
-#Region "Bent Bar Symbols"
+#Region "Bar Bending Schedules"
 
     ''' <summary>
-    ''' Explodes the Bent Bar Symbols of the space into space elements, 
-    ''' then erases the Bent Bar Symbols.
+    ''' Explodes the bar bending schedules of the space into space elements, 
+    ''' then erases the schedules.
     ''' </summary>
     Private Shared Sub ExplodeBBS(ByVal db As Database,
                              ByVal spaceName As String)
@@ -85,17 +85,17 @@ Public Class CommandExplodeAll
             If bt.Has(Constants.BBS_BTR_Name) Then
 
                 Dim bbsBlock As BlockTableRecord = bt(Constants.BBS_BTR_Name).GetObject(OpenMode.ForRead)
-                ' Without the symbol block definition there are no references to explode.
+                ' Without the schedule block definition there are no references to explode.
                 Dim bbsIds As ObjectIdCollection = bbsBlock.GetBlockReferenceIds(False, False)
 
-                ' Loop in the bent bar symbols
+                ' Loop in the bar bending schedules
                 For Each bbsId As ObjectId In bbsIds
                     ' Get bbs
                     If (bbsId.IsValid And _
                       Not bbsId.IsErased And _
                       Not bbsId.IsNull) Then
                         Dim bbsRef As BlockReference = bbsId.GetObject(OpenMode.ForWrite)
-                        ' A symbol on another layout or inside another block stays where it is.
+                        ' A schedule on another layout or inside another block stays where it is.
                         If bbsRef.OwnerId <> space.ObjectId Then Continue For
 
                         ' Explode bbs
@@ -106,7 +106,7 @@ Public Class CommandExplodeAll
 
                         ' Add explosion result to space.
                         For Each ent As Entity In coll
-                            ' Each piece is put on the exploded-symbol layer, then appended
+                            ' Each piece is put on the exploded-schedule layer, then appended
                             ' and registered with the transaction so it is saved with the
                             ' commit.
                             ent.Layer = AutoRebarLayers.ExplodedBBS.Name

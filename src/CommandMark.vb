@@ -152,7 +152,7 @@ Public Class CommandMark
                 End Select
             End While
         End If
-' Reached only on unexpected prompt statuses; nothing is done after it.
+' Reached after the mark is drawn and on unexpected prompt statuses; nothing is done after it.
 ExitCommand: ' esce
 
     End Sub

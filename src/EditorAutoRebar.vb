@@ -440,7 +440,7 @@ Partial Public Class EditorAutoRebar
         Return res
     End Function
 
-#Region "Chair"
+#Region "Points"
     Public Shared Function GetInsertionPoint(ByVal variableOption As Boolean) As PromptPointResult
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim options As PromptPointOptions
@@ -480,7 +480,7 @@ Partial Public Class EditorAutoRebar
     End Function
 
 
-#End Region 'Chair
+#End Region 'Points
 
     Public Shared Function SelectAllMarks(ByVal doc As Document) As PromptSelectionResult
         ' "LINE" and "LWPOLYLINE" are the DXF names matching the Line and Polyline classes used by

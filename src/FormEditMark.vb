@@ -204,7 +204,7 @@ Public Class FormEditMark
     ''' positive. Dimension mode needs a resolved dimension.
     ''' </summary>
     Private Function AllDataAreValid() As Boolean
-        ' other properties are validated automatically by TextBox formatters
+        ' n, a and b are limited by their KeyPress filters only
         If Utility.IsNumericNegative(Me.TextBoxSpacing_cu.Text) Then Return False
         ' The extension text is checked only in manual mode, because in dimension mode the
         ' measurement replaces it.

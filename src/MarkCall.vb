@@ -641,7 +641,7 @@ Public Class MarkSymbol
     ''' </summary>
     ''' <param name="text"></param>
     ''' <param name="center">Punto d'inserimento del mark symbol, che viene fatto coincidere con punto medio segmento DBText</param>
-    ''' <param name="rotation_rad">Angolo di rotazione in radianti orario a partire da asse X</param>
+    ''' <param name="rotation_rad">Angolo di rotazione in radianti antiorario a partire da asse X</param>
     ''' <remarks>
     ''' Vengono settate la proprietà che riporta le dimensioni di ingombro e gli oggetti della polyline e del DBText
     ''' </remarks>

@@ -649,7 +649,7 @@ Public Class Utility
 			Dim btBlockTable As BlockTable = db.BlockTableId.GetObject(OpenMode.ForRead)
 			If btBlockTable.Has(BTRName) Then
 				Dim btRec As BlockTableRecord = btBlockTable(BTRName).GetObject(OpenMode.ForRead)
-				' Only direct, unnested references are counted.
+				' Nested references are counted too.
 				Dim objIds As ObjectIdCollection = btRec.GetBlockReferenceIds(False, False)
 				If objIds.Count > 0 Then
 					bRes = True
