@@ -496,7 +496,7 @@ Public Structure MarkStrings
     ''' <param name="spacing_ud">Double spacing, in unità de disegno (presupponiamo convertita dai millimetri)</param>
     ''' <param name="isVariable">Boolean isVariable</param>
     ''' <param name="startLength_mm">Start length del primo diametro a e delle b barre in millimetri</param>
-    ''' <param name="numbOfBars">integer barre addizionali</param>
+    ''' <param name="numbOfBars">integer numero totale di barre</param>
     ''' <remarks></remarks>
     Friend Sub New(ByVal groupCount As Integer, ByVal a As Integer, ByVal b As Integer, ByVal diameter_mm As Double, ByVal spacing_ud As Double, ByVal isVariable As Boolean, ByVal startLength_mm As Double, ByVal endLength_mm As Double, ByVal numbOfBars As Integer, ByVal extension_ud As Double, ByVal notesText As String, ByVal errorText As String)
         'creiamo la stringa Diametro

@@ -407,7 +407,7 @@ Public Class Options
       End Property
 
       '''<summary>
-      ''' the unitar offset is the offset for each 50cm
+      ''' the unitar offset is the offset as a multiple of the text height
       ''' '''</summary>
       Public Shared Property UnitarOffset() As Double
         Get
@@ -460,7 +460,7 @@ Public Class Options
       End Property
 
       ''' <summary>
-      ''' Convert the scale of the drawing to the local dimension for the mark
+      ''' Convert model units to the local dimension unit
       ''' </summary>
       ''' <returns>Conversion factor</returns>
       Public Shared Function Factor() As Double
