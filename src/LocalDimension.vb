@@ -855,12 +855,7 @@ Public Class LocalDimensionList
             Return mFactor
         End Get
         Set(ByVal Value As Double)
-            Dim mad As LocalDimension
-
             mFactor = Value
-            For Each mad In List
-                mad.Factor = Value
-            Next
             Update()
 
         End Set
@@ -871,12 +866,7 @@ Public Class LocalDimensionList
             Return mDigits
         End Get
         Set(ByVal Value As Byte)
-            Dim mad As LocalDimension
-
             mDigits = Value
-            For Each mad In List
-                mad.Digits = Value
-            Next
             Update()
         End Set
     End Property
@@ -905,10 +895,6 @@ Public Class LocalDimensionList
             End If
 
             mTextStyleId = Value
-            Dim t As LocalDimension
-            For Each t In List
-                t.TextStyleId = Value
-            Next
             Update()
         End Set
     End Property
@@ -918,11 +904,7 @@ Public Class LocalDimensionList
             Return mUnitarOffset
         End Get
         Set(ByVal Value As Double)
-            Dim mad As LocalDimension
             mUnitarOffset = Value
-            For Each mad In List
-                mad.UnitarOffset = Value
-            Next
             Update()
         End Set
     End Property

@@ -354,8 +354,7 @@ Public Class Utility
 	Public Shared Function UcsAngle(ByVal myDocument As Document) As Double
 		' Only the rotation of the UCS X direction about world Z is captured here. This is the
 		' offset that both angle overloads of ToGlobal and ToLocal add or subtract.
-		Dim xAxis As New Vector3d(1, 0, 0)
-		Return AngleFromVaToVb(xAxis, myDocument.Database.Ucsxdir)
+		Return AngleFromVaToVb(Vector3d.XAxis, myDocument.Database.Ucsxdir)
 	End Function
 #End Region
 #Region "BulgeCalculation"
